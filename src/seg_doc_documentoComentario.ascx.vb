@@ -539,12 +539,6 @@ Partial Class controles_seg_doc_documentoComentario
                             l_lts_usuarios.Add(samm_web.web.f_int_usuarioActual())
                             m_int_idNuevoComentario = 0
 
-                            m_str_resultado = m_i_comentario.f_str_crearComentario(a_int_idRegistroSeleccionado, m_str_documentoComentario_codigo, m_str_comentario, m_str_documentoComentario, m_bol_recordar, m_bol_cerrada, m_int_idDocumento, l_lts_usuarios, m_int_idTarea, m_dat_fechaRecordar_fh, m_dat_fechaCreacion, m_dat_fechaOrden, m_int_idNuevoComentario, m_int_idContacto, m_int_relevante, 0)
-
-                            If m_str_resultado <> "" Then
-                                Throw New Exception(Resources.res_mensajes.errorGuardar + m_str_resultado)
-                            End If
-
                         Else
                             lbl_mensaje.Text = samm_web.web.f_str_textoDesdeArchivoRecurso("res_mensajes", "noConfiguradoRecordatorio")
                         End If
@@ -672,13 +666,13 @@ Partial Class controles_seg_doc_documentoComentario
 
         'Busca por usuario
         If grd_tecnicos.Rows.Count > 0 Then
-            l_str_filtro += " and [id_usuario] in(" + CStr(bus_documento.ValorSeleccionado) + ")"
+            l_str_filtro += " and [id_usuario] in(" + samm_logica.Miscelanea.f_str_campoToComas(Me.a_dtt_tecnicos, "id", ",") + ")"
         End If
         
         
         'Busca por la fecha de recordatorio
         If fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# And fec_fecha_recordatorio.FechaSeleccionada <> #1/1/1900# Then
-            l_str_filtro += " and [fechaRecordar_fh] = " + CStr(fec_fecha_recordatorio.FechaSeleccionada)
+            l_str_filtro += " and [fechaRecordar_fh] = " + capadatos.samm_datos.Idae.f_str_fechaBD_hora(fec_fecha_recordatorio.FechaSeleccionada)
         End If
 
         Return l_str_filtro
