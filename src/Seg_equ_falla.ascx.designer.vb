@@ -164,5 +164,5 @@ Partial Public Class controles_seg_equ_falla
 	'''Auto-generated field.
 	'''To modify move field declaration from designer file to code-behind file.
 	'''</remarks>
-	Protected WithEvents Bocadillo As Global.controles_general_bocadillo
+	Protected WithEvents Bocadillo As Global.samm_componentes.controles_general_bocadillo
 End Class

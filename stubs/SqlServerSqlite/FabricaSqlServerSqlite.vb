@@ -45,9 +45,25 @@ Public Class FabricaSqlServerSqlite
     End Function
 End Class
 
-''' <summary>Adaptador: el DbDataAdapter común basta sobre los comandos de este proveedor.</summary>
+''' <summary>
+''' Adaptador: el DbDataAdapter común sobre los comandos de este proveedor. SQLite no da tipo a una
+''' columna calculada cuando no hay filas; SQL Server sí: en ese caso se toma como texto, para que
+''' DataTable.Merge con la misma consulta con filas no choque por el tipo.
+''' </summary>
 Public Class AdaptadorSqlServerSqlite
     Inherits DbDataAdapter
+
+    Protected Overrides Function Fill(dataTables() As DataTable, startRecord As Integer, maxRecords As Integer, command As IDbCommand, behavior As CommandBehavior) As Integer
+        Dim l_int_filas As Integer = MyBase.Fill(dataTables, startRecord, maxRecords, command, behavior)
+        For Each l_dtt As DataTable In dataTables
+            If l_dtt.Rows.Count = 0 Then
+                For Each l_col As DataColumn In l_dtt.Columns
+                    If l_col.DataType Is GetType(Object) Then l_col.DataType = GetType(String)
+                Next
+            End If
+        Next
+        Return l_int_filas
+    End Function
 End Class
 #End Region
 

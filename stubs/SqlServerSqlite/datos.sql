@@ -41,6 +41,8 @@ INSERT INTO seg_permiso (id, uid, active, empresa, licencia, id_usuario_creo, fe
 INSERT INTO seg_permiso (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_rol, objeto, accion) VALUES (16, 'ac446ec3-4b1d-55d2-8f3a-f1dd4e11b41d', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 'doc_documentoComentario_7', 'editar');
 INSERT INTO seg_permiso (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_rol, objeto, accion) VALUES (17, 'c5d944c5-04a8-5f47-819f-a434f23d8f9b', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 'doc_documentoComentario_11', 'crear');
 INSERT INTO seg_permiso (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_rol, objeto, accion) VALUES (18, 'b50876ac-5586-5623-8f72-dbd607418291', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 'doc_documentoComentario_11', 'editar');
+INSERT INTO seg_permiso (id, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_rol, objeto, accion) VALUES (19, 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 'doc_documentoComentario', 'crear');
+INSERT INTO seg_permiso (id, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_rol, objeto, accion) VALUES (20, 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 'doc_documentoComentario', 'editar');
 
 INSERT INTO gen_zona (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, zona) VALUES (1, 'bb8606a1-1e3b-5983-9091-42063227868a', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Zona norte');
 INSERT INTO gen_zona (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, zona) VALUES (2, '7f991b04-6a66-59ad-ad29-ba5449a84620', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Zona centro');

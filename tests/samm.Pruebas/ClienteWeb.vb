@@ -7,7 +7,7 @@ Imports System.Net.Http
 ''' server ID (the end of their ASP.NET name).
 ''' </summary>
 Public Class ClienteWeb
-    Public Const c_str_sitio As String = "http://127.0.0.1:8080"
+    Public Shared ReadOnly c_str_sitio As String = "http://127.0.0.1:" & If(Environment.GetEnvironmentVariable("PUERTO_SITIO"), "8080")
 
     Private ReadOnly m_cli As HttpClient
     Private m_str_url As String

@@ -1,0 +1,36 @@
+Namespace Global.controles
+
+    ''' <summary>
+    ''' Botón de imagen cuyo texto alternativo dice su acción (por ejemplo "Guardar"), de modo que
+    ''' se ve y se usa aunque no tenga imagen. Click llega con ImageClickEventArgs.
+    ''' </summary>
+    Public Class BotonImagen
+        Inherits ImageButton
+
+        Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
+            MyBase.OnPreRender(e)
+            If AlternateText = "" Then AlternateText = If(CommandName <> "", CommandName, "Aceptar")
+            If ToolTip = "" Then ToolTip = AlternateText
+            If CssClass = "" Then CssClass = "btn_imagen"
+        End Sub
+
+        ''' <summary>
+        ''' Sin imagen no se escribe src (un src vacío haría que el navegador pidiera la página
+        ''' misma como imagen); el navegador muestra entonces el texto alternativo.
+        ''' </summary>
+        Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            If ImageUrl <> "" Then
+                MyBase.Render(writer)
+                Return
+            End If
+            Using l_sw As New IO.StringWriter()
+                Using l_htw As New HtmlTextWriter(l_sw)
+                    MyBase.Render(l_htw)
+                End Using
+                writer.Write(l_sw.ToString().Replace(" src=""""", ""))
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
