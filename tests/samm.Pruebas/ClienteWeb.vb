@@ -17,6 +17,8 @@ Public Class ClienteWeb
     Public Sub New(Optional ByVal p_str_usuario As String = "admin")
         Dim l_manejador As New HttpClientHandler With {.CookieContainer = New CookieContainer(), .AllowAutoRedirect = True}
         m_cli = New HttpClient(l_manejador) With {.Timeout = TimeSpan.FromSeconds(120)}
+        ' Mono renders validators and client scripts only for a browser it knows.
+        m_cli.DefaultRequestHeaders.UserAgent.ParseAdd("Mozilla/5.0 (X11; Linux x86_64) AppleWebKit/537.36 (KHTML, like Gecko) Chrome/120.0 Safari/537.36")
         m_cli.GetAsync(c_str_sitio & "/forms/ter/ter_tercero.aspx?usuario=" & p_str_usuario).Result.EnsureSuccessStatusCode()
     End Sub
 
