@@ -75,6 +75,19 @@ Public Class controles_general_textoAvanzado
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
     End Sub
+
+    ''' <summary>
+    ''' Se escribe sin sangría: la sangría del escritor quedaría dentro del textarea y el navegador
+    ''' la devolvería como texto escrito.
+    ''' </summary>
+    Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+        Using l_sw As New IO.StringWriter()
+            Using l_htw As New HtmlTextWriter(l_sw, "")
+                MyBase.Render(l_htw)
+            End Using
+            writer.Write(l_sw.ToString())
+        End Using
+    End Sub
 #End Region
 
 End Class
