@@ -15,6 +15,16 @@ Namespace Global.controles
         End Sub
 
         ''' <summary>
+        ''' La imagen envía el formulario por sí misma, después de la validación del navegador; sin
+        ''' esto Mono la envía también por script aunque la validación falle.
+        ''' </summary>
+        Protected Overrides Function GetPostBackOptions() As PostBackOptions
+            Dim l_pbo As PostBackOptions = MyBase.GetPostBackOptions()
+            l_pbo.ClientSubmit = False
+            Return l_pbo
+        End Function
+
+        ''' <summary>
         ''' Sin imagen no se escribe src (un src vacío haría que el navegador pidiera la página
         ''' misma como imagen); el navegador muestra entonces el texto alternativo.
         ''' </summary>
