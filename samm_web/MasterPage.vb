@@ -13,7 +13,9 @@ Public Class MasterPage
     Public Sub s_aplicarScript(ByVal p_ctl_control As Control, ByVal p_str_script As String, Optional ByVal p_bol As Boolean = False)
         ' La clave sale del script: el mismo script pedido dos veces corre una sola vez.
         Dim l_str_clave As String = "s_aplicarScript_" & p_str_script.GetHashCode().ToString()
-        ScriptManager.RegisterStartupScript(p_ctl_control, p_ctl_control.GetType(), l_str_clave, p_str_script, True)
+        ' Mono junta los scripts de inicio en un solo bloque, uno tras otro: cada uno termina en ";"
+        ' y salto de línea para que "window.close()" seguido de otro script no rompa el bloque.
+        ScriptManager.RegisterStartupScript(p_ctl_control, p_ctl_control.GetType(), l_str_clave, p_str_script & ";" & vbLf, True)
     End Sub
 #End Region
 

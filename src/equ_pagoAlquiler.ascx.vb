@@ -168,12 +168,12 @@ Partial Class controles_seg_equ_pagoAlquiler
 
         If p_int_idRegistro > 0 Then
             l_equ_pagoAlquiler = New capadatos.samm_datos.equ_pagoAlquiler(p_int_idRegistro, f_int_usuarioActual)
-            ' An invoice date equal to 1 Jan 1900 locks the amount owed as well as the invoice
-            ' fields. Any other date locks only the invoice value, number and date.
+            ' An invoice date equal to 1 Jan 1900 (not invoiced yet) locks only the invoice value,
+            ' number and date. Any other date locks the amount owed as well as the invoice fields.
             If l_equ_pagoAlquiler.a_dat_fecha_factura_ff = New Date(1900, 1, 1) Then
-                s_controlesDespuesDeFacturar()
-            Else
                 s_controlesAntesDeFacturar()
+            Else
+                s_controlesDespuesDeFacturar()
             End If
 
             Me.a_int_idRegistroSeleccionado = p_int_idRegistro
