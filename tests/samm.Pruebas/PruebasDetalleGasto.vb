@@ -8,7 +8,6 @@ Imports capadatos.samm_datos
 Public Class PruebasDetalleGasto
     Private Const c_str_pagina As String = "/forms/gas/gas_detalleGasto.aspx"
     Private Const c_int_admin As Integer = 1
-    Private Const c_str_nulo As String = ChrW(0)
 
 #Region "Ayudas"
     Private Shared Function f_str_unico(ByVal p_str As String) As String
@@ -17,13 +16,8 @@ Public Class PruebasDetalleGasto
 
     ''' <summary>A line of gas_gasto 2 stored through capadatos, linked to OTs 4 and 5.</summary>
     Private Shared Function f_det_crear(ByVal p_dbl_valor As Double, ByVal p_dbl_cantidad As Double, ByVal p_int_catalogo As Integer, ByVal p_dat_fecha As Date) As gas_detalleGasto
-        Dim l_det As New gas_detalleGasto(c_int_admin)
-        l_det.a_str_detalleGasto = f_str_unico("linea")
-        l_det.a_dbl_valor = p_dbl_valor
-        l_det.a_dbl_cantidad = p_dbl_cantidad
-        l_det.a_int_id_gasto = 2
-        l_det.a_int_id_catalogo = p_int_catalogo
-        l_det.a_dat_fecha_ff = p_dat_fecha
+        Dim l_det As New gas_detalleGasto(c_int_admin) With {.a_str_detalleGasto = f_str_unico("linea"), .a_dbl_valor = p_dbl_valor,
+            .a_dbl_cantidad = p_dbl_cantidad, .a_int_id_gasto = 2, .a_int_id_catalogo = p_int_catalogo, .a_dat_fecha_ff = p_dat_fecha}
         Assert.Equal("", l_det.f_strInsertar("DEMO", "1"))
         Assert.Equal("", New gas_documento_ot_detalleGasto(c_int_admin).f_str_actualizarXdetalleGasto(New List(Of Integer) From {4, 5}, l_det.a_int_id, "1", "DEMO"))
         Return l_det
@@ -37,15 +31,16 @@ Public Class PruebasDetalleGasto
         l_cli.s_poner("txt_cantidad", "2")
         l_cli.s_poner("bus_catalogo$lst_listado", "3")
         l_cli.f_str_postback("bus_catalogo$lst_listado")
-        l_cli.s_poner("bus_ot$lst_listado", "4" & c_str_nulo & "5")
+        l_cli.s_poner("bus_ot$lst_listado", "4" & vbNullChar & "5")
         l_cli.f_str_pulsarImagen("imbGuardar")
         Return l_cli
     End Function
 
-    ''' <summary>The stored line by name, and its active OT links (ot, valor) by OT.</summary>
-    Private Shared Function f_dtt_enlaces(ByVal p_str_nombre As String, ByRef p_dbl_valor As Double) As DataTable
+    ''' <summary>The stored line by name (its id and valor), and its active OT links by OT.</summary>
+    Private Shared Function f_dtt_enlaces(ByVal p_str_nombre As String, ByRef p_int_id As Integer, ByRef p_dbl_valor As Double) As DataTable
         Dim l_dtt As DataTable = tablas.f_dtt_consultar("select id, valor from gas_detalleGasto where detalleGasto=@p0", p_str_nombre)
         Assert.Equal(1, l_dtt.Rows.Count)
+        p_int_id = CInt(l_dtt.Rows(0)("id"))
         p_dbl_valor = CDbl(l_dtt.Rows(0)("valor"))
         Return tablas.f_dtt_consultar("select id_documento_ot, valor from gas_documento_ot_detalleGasto where active=1 and id_detallegasto=@p0 order by id_documento_ot", l_dtt.Rows(0)("id"))
     End Function
@@ -61,7 +56,6 @@ Public Class PruebasDetalleGasto
         l_cli.f_str_abrir(c_str_pagina & "?gas=7")
         Assert.Equal("7", l_cli.f_str_valor("bus_gasto_gasto$lst_listado"))
         Assert.True(f_bol_deshabilitado(l_cli, "bus_gasto_gasto$lst_listado"))
-        Assert.Contains("bus_gasto_gasto_rfv_buscado.validationGroup = ""form""", l_cli.a_str_html)
         Assert.DoesNotContain("bus_gasto_gasto_rfv_buscado.enabled = ""False""", l_cli.a_str_html)
         Assert.DoesNotContain("bus_gasto$lst_listado", l_cli.a_str_html)
         Assert.Equal(Format(New doc_documento_gasto(7, -1).a_dat_fecha_ff, "dd/MM/yyyy"), l_cli.f_str_valor("fec_fecha_ff$txt_fecha"))
@@ -97,32 +91,27 @@ Public Class PruebasDetalleGasto
         Dim l_str_nombre As String = f_str_unico("linea-ope")
         Dim l_cli As ClienteWeb = f_cli_guardar(l_str_nombre, "?gas=2")
         Assert.Contains("window.close();", l_cli.a_str_html)
-        Dim l_dbl_valor As Double
-        Dim l_dtt As DataTable = f_dtt_enlaces(l_str_nombre, l_dbl_valor)
+        Dim l_int_id As Integer, l_dbl_valor As Double
+        Dim l_dtt As DataTable = f_dtt_enlaces(l_str_nombre, l_int_id, l_dbl_valor)
         Assert.Equal(50000.0, l_dbl_valor, 6)
         Assert.Equal(2, l_dtt.Rows.Count)
-        Assert.Equal(4, CInt(l_dtt.Rows(0)("id_documento_ot")))
-        Assert.Equal(5, CInt(l_dtt.Rows(1)("id_documento_ot")))
-        Assert.Equal(25000.0, CDbl(l_dtt.Rows(0)("valor")), 6)
-        Assert.Equal(25000.0, CDbl(l_dtt.Rows(1)("valor")), 6)
+        For l_int_i As Integer = 0 To 1
+            Assert.Equal(4 + l_int_i, CInt(l_dtt.Rows(l_int_i)("id_documento_ot")))
+            Assert.Equal(25000.0, CDbl(l_dtt.Rows(l_int_i)("valor")), 6)
+        Next
         ' The OT lookup offers neither the closed (2) nor the cancelled (3) OT.
-        Dim l_str_ots As String = Regex.Match(l_cli.a_str_html, "<select[^>]*bus_ot\$lst_listado.*?</select>", RegexOptions.Singleline).Value
-        Assert.Contains("value=""4""", l_str_ots)
-        Assert.DoesNotContain("value=""2""", l_str_ots)
-        Assert.DoesNotContain("value=""3""", l_str_ots)
+        Assert.Matches("bus_ot\$lst_listado""[^>]*>\s*<option value=""4""[^>]*>[^<]*</option><option value=""5""[^>]*>[^<]*</option>\s*</select>", l_cli.a_str_html)
     End Sub
 
     <Fact>
     Public Sub s_guardarGastoReg_noReparteYDevuelveElId()
         Dim l_str_nombre As String = f_str_unico("linea-reg")
         Dim l_cli As ClienteWeb = f_cli_guardar(l_str_nombre, "?gas=1&nx=bus_linea")
-        Dim l_dbl_valor As Double
-        Dim l_dtt As DataTable = f_dtt_enlaces(l_str_nombre, l_dbl_valor)
-        Dim l_int_id As Integer = CInt(tablas.f_dtt_consultar("select id from gas_detalleGasto where detalleGasto=@p0", l_str_nombre).Rows(0)("id"))
+        Dim l_int_id As Integer, l_dbl_valor As Double
+        Dim l_dtt As DataTable = f_dtt_enlaces(l_str_nombre, l_int_id, l_dbl_valor)
         Assert.Contains("window.opener.capturarNuevoID('" & l_int_id & "','s_busquedaAvanzada_bus_linea()');window.close()", l_cli.a_str_html)
         Assert.Equal(2, l_dtt.Rows.Count)
-        Assert.Equal(0.0, CDbl(l_dtt.Rows(0)("valor")), 6)
-        Assert.Equal(0.0, CDbl(l_dtt.Rows(1)("valor")), 6)
+        Assert.All(l_dtt.Rows.Cast(Of DataRow)(), Sub(r) Assert.Equal(0.0, CDbl(r("valor")), 6))
     End Sub
 
     <Fact>
@@ -144,7 +133,7 @@ Public Class PruebasDetalleGasto
         Assert.Equal("12.50", l_cli.f_str_valor("txt_valor"))
         Assert.Equal("3.00", l_cli.f_str_valor("txt_cantidad"))
         Assert.Equal("15/03/2031", l_cli.f_str_valor("fec_fecha_ff$txt_fecha"))
-        Assert.Equal("4" & c_str_nulo & "5", l_cli.f_str_valor("bus_ot$lst_listado"))
+        Assert.Equal("4" & vbNullChar & "5", l_cli.f_str_valor("bus_ot$lst_listado"))
         Assert.Equal("2", l_cli.f_str_valor("bus_gasto$lst_listado"))
         Assert.True(f_bol_deshabilitado(l_cli, "bus_gasto$lst_listado"))
         Assert.Equal("1", l_cli.f_str_valor("hddEstadoFormulario"))

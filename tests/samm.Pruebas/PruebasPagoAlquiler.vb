@@ -16,22 +16,16 @@ Public Class PruebasPagoAlquiler
     End Function
 
     Private Shared Function f_int_alquiler() As Integer
-        Dim l_doc As New doc_documento(c_int_admin)
-        l_doc.a_str_documento_numero = f_str_unico("ALQ")
-        l_doc.a_int_id_tipodocumento = 7
+        Dim l_doc As New doc_documento(c_int_admin) With {.a_str_documento_numero = f_str_unico("ALQ"), .a_int_id_tipodocumento = 7}
         Assert.Equal("", l_doc.f_strInsertar("DEMO", "1"))
         Return l_doc.a_int_id
     End Function
 
     Private Shared Function f_pag_pago(ByVal p_int_alquiler As Integer, ByVal p_dbl_valor As Double, ByVal p_dat_factura As Date,
                                        Optional ByVal p_dat_esperada As Date = Nothing, Optional ByVal p_str_factura As String = "") As equ_pagoAlquiler
-        Dim l_pag As New equ_pagoAlquiler(c_int_admin)
-        l_pag.a_str_pagoAlquiler = f_str_unico("pago")
-        l_pag.a_int_id_documento_alquiler = p_int_alquiler
-        l_pag.a_dbl_valorPorCobrar = p_dbl_valor
-        l_pag.a_dat_fecha_factura_ff = p_dat_factura
+        Dim l_pag As New equ_pagoAlquiler(c_int_admin) With {.a_str_pagoAlquiler = f_str_unico("pago"), .a_int_id_documento_alquiler = p_int_alquiler,
+            .a_dbl_valorPorCobrar = p_dbl_valor, .a_dat_fecha_factura_ff = p_dat_factura, .a_str_numeroFactura = p_str_factura}
         If p_dat_esperada <> Nothing Then l_pag.a_dat_fechaEsperadaPago_ff = p_dat_esperada
-        l_pag.a_str_numeroFactura = p_str_factura
         Assert.Equal("", l_pag.f_strInsertar("DEMO", "1"))
         Return l_pag
     End Function
