@@ -72,6 +72,17 @@ Public Class controles_general_textoAvanzado
         s_ponerBocadillo(txt_texto.Attributes, TextoBocadillo)
     End Sub
 
+    ''' <summary>
+    ''' Sin sangría: Mono escribe la del escritor tras el salto de línea con que abre el texto de
+    ''' un textarea, y el navegador la tomaría como parte del texto.
+    ''' </summary>
+    Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
+        Dim l_int_sangria As Integer = writer.Indent
+        writer.Indent = 0
+        MyBase.RenderContents(writer)
+        writer.Indent = l_int_sangria
+    End Sub
+
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
     End Sub
