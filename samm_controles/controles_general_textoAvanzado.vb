@@ -72,21 +72,19 @@ Public Class controles_general_textoAvanzado
         s_ponerBocadillo(txt_texto.Attributes, TextoBocadillo)
     End Sub
 
-    Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
-        writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
+    ''' <summary>
+    ''' Sin sangría: Mono escribe la del escritor tras el salto de línea con que abre el texto de
+    ''' un textarea, y el navegador la tomaría como parte del texto.
+    ''' </summary>
+    Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
+        Dim l_int_sangria As Integer = writer.Indent
+        writer.Indent = 0
+        MyBase.RenderContents(writer)
+        writer.Indent = l_int_sangria
     End Sub
 
-    ''' <summary>
-    ''' Se escribe sin sangría: la sangría del escritor quedaría dentro del textarea y el navegador
-    ''' la devolvería como texto escrito.
-    ''' </summary>
-    Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
-        Using l_sw As New IO.StringWriter()
-            Using l_htw As New HtmlTextWriter(l_sw, "")
-                MyBase.Render(l_htw)
-            End Using
-            writer.Write(l_sw.ToString())
-        End Using
+    Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
+        writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
     End Sub
 #End Region
 
