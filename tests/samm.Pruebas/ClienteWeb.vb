@@ -87,6 +87,9 @@ Public Class ClienteWeb
         Next
         Dim l_m As Match = Regex.Match(a_str_html, "name=""([^""]*\$" & Regex.Escape(p_str_id) & ")""")
         If l_m.Success Then Return l_m.Groups(1).Value
+        ' A control that is no field (a grid) is named by its __doPostBack links.
+        l_m = Regex.Match(a_str_html, "__doPostBack\((?:&#39;|')([^&']*\$" & Regex.Escape(p_str_id) & ")(?:&#39;|')")
+        If l_m.Success Then Return l_m.Groups(1).Value
         Throw New Exception("No field " & p_str_id & " in " & m_str_url)
     End Function
 
