@@ -36,23 +36,17 @@ Namespace Global.controles
         ''' <summary>
         ''' Sin imagen no se escribe src (un src vacío haría que el navegador pidiera la página
         ''' misma como imagen); el navegador muestra entonces el texto alternativo.
-        ''' Si valida, el clic se corta cuando la validación del navegador falla: el script que
-        ''' Mono escribe para el botón envía el formulario aunque falle. ValidatorCommonOnSubmit
-        ''' deja la marca de la validación fallida, que si no bloquearía el siguiente envío.
         ''' </summary>
         Protected Overrides Sub Render(ByVal writer As HtmlTextWriter)
+            If ImageUrl <> "" Then
+                MyBase.Render(writer)
+                Return
+            End If
             Using l_sw As New IO.StringWriter()
                 Using l_htw As New HtmlTextWriter(l_sw)
                     MyBase.Render(l_htw)
                 End Using
-                Dim l_str_html As String = l_sw.ToString()
-                If ImageUrl = "" Then l_str_html = l_str_html.Replace(" src=""""", "")
-                If CausesValidation Then
-                    l_str_html = l_str_html.Replace(" onclick=""", " onclick=""if(typeof(Page_ClientValidate)=='function'&&!Page_ClientValidate('" &
-                                                    HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(ValidationGroup)) &
-                                                    "')){if(typeof(ValidatorCommonOnSubmit)=='function')ValidatorCommonOnSubmit();return false;}")
-                End If
-                writer.Write(l_str_html)
+                writer.Write(l_sw.ToString().Replace(" src=""""", ""))
             End Using
         End Sub
 

@@ -86,17 +86,6 @@ Public Class controles_general_textoAvanzado
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
     End Sub
-
-    ''' <summary>
-    ''' El cuadro se escribe sin sangría: la sangría tras el salto de línea con que empieza el
-    ''' textarea quedaría en su valor y el navegador la devolvería delante del texto.
-    ''' </summary>
-    Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
-        Dim l_int_sangria As Integer = writer.Indent
-        writer.Indent = 0
-        MyBase.RenderContents(writer)
-        writer.Indent = l_int_sangria
-    End Sub
 #End Region
 
 End Class
