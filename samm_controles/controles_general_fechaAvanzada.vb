@@ -10,7 +10,11 @@ Public Class controles_general_fechaAvanzada
 #Region "Campos"
     Private Const c_str_formatoFecha As String = "dd/MM/yyyy"
     Private Const c_str_formatoHora As String = "HH:mm"
-    Private Const c_str_grupoValidacion As String = "form"
+    ''' <summary>
+    ''' Los validadores de la fecha no van en el grupo "form" del botón guardar: avisan junto al campo
+    ''' cuando cambia, y el formulario decide al guardar qué hacer con una fecha que falta.
+    ''' </summary>
+    Private Const c_str_grupoValidacion As String = ""
 
     ''' <summary>
     ''' Valida en el navegador el rango de un CustomValidator cuyo span lleva data-minimo y
