@@ -34,7 +34,7 @@ Public Class Comentario
                                           ByVal p_dat_fechaRecordar_fh As Date,
                                           ByVal p_dat_fechaCreacion As Date,
                                           ByVal p_dat_fechaOrden As Date,
-                                          ByVal p_int_idComentarioNuevo As Integer,
+                                          ByRef p_int_idComentarioNuevo As Integer,
                                           ByVal p_int_idContacto As Integer,
                                           ByVal p_int_relevante As Integer,
                                           ByVal p_int_idComentarioOrigen As Integer) As String Implements IComentario.f_str_crearComentario
@@ -69,6 +69,7 @@ Public Class Comentario
                         Return l_str_error
                     End If
                     l_tx.Commit()
+                    p_int_idComentarioNuevo = l_doc_principal.a_int_id
                 End Using
             End Using
             Return ""

@@ -6,9 +6,9 @@ Public Interface IComentario
     ''' <summary>
     ''' Inserta el comentario principal (id_documentoComentario 0, id_usuario 0) y, por cada usuario de
     ''' la lista distinto de 0, un recordatorio para ese usuario que apunta al principal.
-    ''' Devuelve "" o el texto del error. p_int_idRegistro, p_int_idComentarioNuevo y
-    ''' p_int_idComentarioOrigen no cambian el resultado: siempre se crea un comentario nuevo
-    ''' (el formulario pasa 0 en los dos últimos).
+    ''' Devuelve "" o el texto del error, y en p_int_idComentarioNuevo el id del principal.
+    ''' p_int_idRegistro y p_int_idComentarioOrigen no cambian el resultado: siempre se crea un
+    ''' comentario nuevo.
     ''' </summary>
     Function f_str_crearComentario(ByVal p_int_idRegistro As Integer,
                                    ByVal p_str_documentoComentario_codigo As String,
@@ -22,7 +22,7 @@ Public Interface IComentario
                                    ByVal p_dat_fechaRecordar_fh As Date,
                                    ByVal p_dat_fechaCreacion As Date,
                                    ByVal p_dat_fechaOrden As Date,
-                                   ByVal p_int_idComentarioNuevo As Integer,
+                                   ByRef p_int_idComentarioNuevo As Integer,
                                    ByVal p_int_idContacto As Integer,
                                    ByVal p_int_relevante As Integer,
                                    ByVal p_int_idComentarioOrigen As Integer) As String

@@ -604,7 +604,7 @@ Partial Class controles_seg_doc_documentoComentario
                     'Si se inserta correctamente, se regresa el formulario al estado de detallar
 
                     lbl_mensaje.Attributes("style") = "display:none"
-                    a_int_idRegistroSeleccionado = l_doc_documentoComentario.a_int_id
+                    a_int_idRegistroSeleccionado = m_int_idNuevoComentario
 
                     'Si proviene de una busqueda avanzada
                     If Request.QueryString("nx") <> "" Then

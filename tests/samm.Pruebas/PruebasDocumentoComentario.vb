@@ -127,8 +127,8 @@ Public Class PruebasDocumentoComentario
         l_cli = f_cli_eligiendo("0", l_str_mio, "?d=1&nx=bus_comentario")
         l_cli.s_poner("rbl_opcionRecordar", "1")
         f_str_guardar(l_cli)
-        Assert.Contains("window.opener.capturarNuevoID(", l_cli.a_str_html)
         Assert.Equal({"0,1", "1,1"}, {f_str_columna(l_str_mio, "id_usuario"), f_str_columna(l_str_mio, "recordar")})
+        Assert.Contains("window.opener.capturarNuevoID('" & f_str_columna(l_str_mio, "id").Split(","c)(0) & "',", l_cli.a_str_html)
     End Sub
 
     <Fact>
