@@ -89,9 +89,13 @@ Public Module web
         If l_ctx Is Nothing Then Return ""
         Dim l_req As HttpRequest = l_ctx.Request
         Dim l_str_servidor As String = l_req.Url.GetLeftPart(UriPartial.Authority)
-        ' Detrás de nginx la cabecera Host dice a qué dirección y puerto llamó el navegador.
+        ' Detrás de nginx la cabecera Host dice a qué dirección llamó el navegador; el nginx de
+        ' Debian la pasa sin el puerto ($host), que entonces es el de la petición (SERVER_PORT).
         Dim l_str_host As String = l_req.Headers("Host")
-        If Not String.IsNullOrEmpty(l_str_host) Then l_str_servidor = l_req.Url.Scheme & "://" & l_str_host
+        If Not String.IsNullOrEmpty(l_str_host) Then
+            If Not l_str_host.Contains(":") AndAlso Not l_req.Url.IsDefaultPort Then l_str_host &= ":" & l_req.Url.Port
+            l_str_servidor = l_req.Url.Scheme & "://" & l_str_host
+        End If
         Return l_str_servidor & If(l_req.ApplicationPath, "/").TrimEnd("/"c)
     End Function
 #End Region

@@ -18,9 +18,9 @@
                 <asp:RequiredFieldValidator ID="rfv_esProspecto" runat="server" ControlToValidate="rbl_esProspecto" ErrorMessage="Indique si es prospecto." Text="*" Display="Dynamic" ValidationGroup="form" /></td>
         </tr>
         <tr>
-            <td><asp:Label ID="lbl_tercero" runat="server" CssClass="lblobligatorio" /></td>
+            <td><asp:Label ID="lbl_tercero" runat="server" CssClass="lbl" /></td>
             <td><asp:TextBox ID="txt_tercero" runat="server" CssClass="txt_formulario" MaxLength="250" />
-                <asp:RequiredFieldValidator ID="rfv_tercero" runat="server" ControlToValidate="txt_tercero" ErrorMessage="El nombre es obligatorio." Text="*" Display="Dynamic" ValidationGroup="form" /></td>
+                <asp:RequiredFieldValidator ID="rfv_tercero" runat="server" ControlToValidate="txt_tercero" ErrorMessage="El nombre es obligatorio." Text="*" Display="Dynamic" ValidationGroup="form" Enabled="false" /></td>
         </tr>
         <tr>
             <td><asp:Label ID="lbl_tercero_codigo" runat="server" CssClass="lbl" /></td>
@@ -68,9 +68,9 @@
                 <asp:RequiredFieldValidator ID="rfv_contacto" runat="server" ControlToValidate="txt_contacto" ErrorMessage="El contacto es obligatorio." Text="*" Display="Dynamic" ValidationGroup="form" Enabled="false" /></td>
         </tr>
         <tr>
-            <td><asp:Label ID="lbl_telefono" runat="server" CssClass="lblobligatorio" /></td>
+            <td><asp:Label ID="lbl_telefono" runat="server" CssClass="lbl" /></td>
             <td><asp:TextBox ID="txt_telefono" runat="server" CssClass="txt_formulario" MaxLength="250" />
-                <asp:RequiredFieldValidator ID="rfv_telefono" runat="server" ControlToValidate="txt_telefono" ErrorMessage="El teléfono es obligatorio." Text="*" Display="Dynamic" ValidationGroup="form" /></td>
+                <asp:RequiredFieldValidator ID="rfv_telefono" runat="server" ControlToValidate="txt_telefono" ErrorMessage="El teléfono es obligatorio." Text="*" Display="Dynamic" ValidationGroup="form" Enabled="false" /></td>
         </tr>
         <tr>
             <td><asp:Label ID="lbl_fax" runat="server" CssClass="lbl" /></td>
@@ -121,12 +121,12 @@
                 <asp:RequiredFieldValidator ID="rfv_esFabricante" runat="server" ControlToValidate="rbl_esFabricante" ErrorMessage="Indique si es fabricante." Text="*" Display="Dynamic" ValidationGroup="form" /></td>
         </tr>
         <tr>
-            <td><asp:Label ID="lbl_esEmpresaPropia" runat="server" CssClass="lblobligatorio" /></td>
+            <td><asp:Label ID="lbl_esEmpresaPropia" runat="server" CssClass="lbl" /></td>
             <td><asp:RadioButtonList ID="rbl_esEmpresaPropia" runat="server" RepeatDirection="Horizontal" CssClass="rbl">
                     <asp:ListItem Value="1" Text="Sí" />
                     <asp:ListItem Value="0" Text="No" />
                 </asp:RadioButtonList>
-                <asp:RequiredFieldValidator ID="rfv_esEmpresaPropia" runat="server" ControlToValidate="rbl_esEmpresaPropia" ErrorMessage="Indique si es empresa propia." Text="*" Display="Dynamic" ValidationGroup="form" /></td>
+                <asp:RequiredFieldValidator ID="rfv_esEmpresaPropia" runat="server" ControlToValidate="rbl_esEmpresaPropia" ErrorMessage="Indique si es empresa propia." Text="*" Display="Dynamic" ValidationGroup="form" Enabled="false" /></td>
         </tr>
         <tr>
             <td><asp:Label ID="lbl_clasificacion" runat="server" CssClass="lbl" /></td>
