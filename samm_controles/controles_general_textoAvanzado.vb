@@ -72,6 +72,17 @@ Public Class controles_general_textoAvanzado
         s_ponerBocadillo(txt_texto.Attributes, TextoBocadillo)
     End Sub
 
+    ''' <summary>
+    ''' El cuadro se dibuja sin sangría: dentro de textarea la sangría del escritor (un tabulador)
+    ''' sería parte del texto, y el navegador la devolvería al guardar o al buscar.
+    ''' </summary>
+    Protected Overrides Sub RenderContents(ByVal writer As HtmlTextWriter)
+        Dim l_int_sangria As Integer = writer.Indent
+        writer.Indent = 0
+        MyBase.RenderContents(writer)
+        writer.Indent = l_int_sangria
+    End Sub
+
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
         writer.AddAttribute(HtmlTextWriterAttribute.Id, ClientID)
     End Sub

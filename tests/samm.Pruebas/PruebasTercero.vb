@@ -194,4 +194,69 @@ Public Class PruebasTercero
         Assert.Contains("window.open('" & ClienteWeb.c_str_sitio & "/forms/doc/doc_documento_cotizacion.aspx?id=" & CStr(l_dtt.Rows(0)(0)) & "','_blank','');", l_cli.a_str_html)
         Assert.Contains("window.close();", l_cli.a_str_html)
     End Sub
+    <Fact>
+    Public Sub s_actualizar_guardaCamposYListas()
+        Dim l_ter As ter_tercero = f_ter_crear("1", "1")
+        Dim l_cli As New ClienteWeb()
+        l_cli.f_str_abrir(c_str_pagina & "?id=" & l_ter.a_int_id)
+        l_cli.s_poner("txt_telefono", "3001112233")
+        l_cli.s_poner("txt_clasificacion", "AA")
+        l_cli.s_poner("bus_zona$lst_listado", "2")
+        l_cli.s_poner("rbl_esProveedor", "1")
+        l_cli.s_poner("bus_listaprecios$lst_listado", "2" & ControlChars.NullChar & "3")
+        l_cli.f_str_pulsarImagen("imbGuardar")
+        Assert.Contains("window.close();", l_cli.a_str_html)
+        Dim l_nuevo As New ter_tercero(l_ter.a_int_id, -1)
+        Assert.Equal({"3001112233", "AA", "2", l_ter.a_str_tercero}, {l_nuevo.a_str_telefono, l_nuevo.a_str_clasificacion, CStr(l_nuevo.a_int_id_zona), l_nuevo.a_str_tercero})
+        Assert.True(l_nuevo.a_bol_esProveedor)
+        Assert.Equal("", l_nuevo.a_str_notas)
+        Assert.Equal("2,3", f_str_ids("select id_listaprecio from ter_tercero_listaprecio where active=1 and id_tercero=@p0 order by 1", l_ter.a_int_id))
+        Assert.Equal(1, tablas.f_dtt_consultar("select id from ter_tercero where tercero=@p0", l_ter.a_str_tercero).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub s_duplicar_copiaDatosEIntermedias()
+        Dim l_ter As ter_tercero = f_ter_crear("1,3", "2")
+        Dim l_cli As New ClienteWeb()
+        l_cli.f_str_abrir(c_str_pagina & "?id=" & l_ter.a_int_id)
+        l_cli.f_str_pulsar("btn_duplicar")
+        Assert.Contains(">Duplicando<", l_cli.a_str_html)
+        Assert.Equal(l_ter.a_str_tercero, l_cli.f_str_valor("txt_tercero"))
+        Dim l_str_nit As String = f_str_unico("901")
+        l_cli.s_poner("txt_tercero_nit", l_str_nit)
+        l_cli.f_str_pulsarImagen("imbGuardar")
+
+        Dim l_int_id As Integer = CInt(tablas.f_obj_escalar("select id from ter_tercero where tercero_nit=@p0", Nothing, l_str_nit))
+        Assert.NotEqual(l_ter.a_int_id, l_int_id)
+        Dim l_copia As New ter_tercero(l_int_id, -1)
+        Assert.Equal({l_ter.a_str_tercero, l_ter.a_str_direccion, l_ter.a_str_telefono, "1", "2"},
+                     {l_copia.a_str_tercero, l_copia.a_str_direccion, l_copia.a_str_telefono, CStr(l_copia.a_int_id_zona), CStr(l_copia.a_int_id_naturalezaTercero)})
+        Assert.True(l_copia.a_bol_esCliente)
+        Assert.Equal("1,3", f_str_ids("select id_sector from ter_tercero_sector where active=1 and id_tercero=@p0 order by 1", l_int_id))
+        Assert.Equal("2", f_str_ids("select id_listaprecio from ter_tercero_listaprecio where active=1 and id_tercero=@p0 order by 1", l_int_id))
+        ' The original keeps its rows.
+        Assert.Equal("1,3", f_str_ids("select id_sector from ter_tercero_sector where active=1 and id_tercero=@p0 order by 1", l_ter.a_int_id))
+    End Sub
+    <Fact>
+    Public Sub s_buscar_porTextoYListasSiNo()
+        Dim l_ter As ter_tercero = f_ter_crear("1", "1")
+        Dim l_str_web As String = f_str_unico("www.o'buscado")
+        tablas.f_int_ejecutar("update ter_tercero set website=@p0, esProspecto=1 where id=@p1", Nothing, l_str_web, l_ter.a_int_id)
+        Dim l_str_enlace As String = "?id=" & l_ter.a_int_id & """>" & l_ter.a_str_tercero & "</a>"
+        Dim l_cli As New ClienteWeb()
+        l_cli.f_str_abrir(c_str_pagina)
+        l_cli.f_str_pulsar("btn_buscar")
+        Assert.Contains(">Búsqueda<", l_cli.a_str_html)
+        Assert.Equal("", l_cli.f_str_valor("txt_tercero"))
+        l_cli.s_poner("txt_website", l_str_web.Substring(4))
+        l_cli.s_poner("rbl_esCliente", "1")
+        l_cli.s_poner("rbl_esProspecto", "1")
+        l_cli.f_str_pulsarImagen("imbGuardar")
+        Assert.Contains(l_str_enlace, l_cli.a_str_html)
+        Assert.Equal(1, Regex.Matches(l_cli.a_str_html, "\?id=\d+"">").Count)
+
+        l_cli.s_poner("rbl_esProspecto", "0")
+        l_cli.f_str_pulsarImagen("imbGuardar")
+        Assert.DoesNotContain(l_str_enlace, l_cli.a_str_html)
+    End Sub
 End Class
