@@ -259,4 +259,46 @@ Public Class PruebasTercero
         l_cli.f_str_pulsarImagen("imbGuardar")
         Assert.DoesNotContain(l_str_enlace, l_cli.a_str_html)
     End Sub
+    <Fact>
+    Public Sub s_ayuda_seEnciendeYSeApaga()
+        Dim l_cli As New ClienteWeb()
+        l_cli.f_str_abrir(c_str_pagina)
+        Dim l_str_ayuda As String = "s_mostrarBocadillo(event,&#39;Indique si el tercero es cliente.&#39;)"
+        Assert.DoesNotContain(l_str_ayuda, l_cli.a_str_html)
+        l_cli.s_poner("chb_ayudaCampo", "on")
+        l_cli.f_str_postback("chb_ayudaCampo")
+        For Each l_str As String In {"txt_tercero_nit", "rbl_esCliente", "rbl_esProspecto", "bus_zona_txt_buscado", "txt_notas_txt_texto"}
+            Assert.Matches("id=""[^""]*_" & l_str & """[^>]*onclick=""javascript:s_mostrarBocadillo|onclick=""javascript:s_mostrarBocadillo[^>]*id=""[^""]*_" & l_str & """", l_cli.a_str_html)
+        Next
+        Assert.Contains(l_str_ayuda, l_cli.a_str_html)
+        Assert.Contains("onmouseout=""document.onmousedown=ocultar_bocadillo;""", l_cli.a_str_html)
+
+        l_cli.a_dic_campos.Remove(l_cli.f_str_nombre("chb_ayudaCampo"))
+        l_cli.f_str_postback("chb_ayudaCampo")
+        Assert.DoesNotContain("s_mostrarBocadillo", Regex.Replace(l_cli.a_str_html, "<script.*?</script>", "", RegexOptions.Singleline))
+    End Sub
+
+    ''' <summary>
+    ''' No page of the first commit calls editarContacto: the test calls it on an instance of the
+    ''' form's class, as a page holding the form would.
+    ''' </summary>
+    <Fact>
+    Public Sub s_editarContacto_reescribeElContactoDeLaSucursal()
+        Dim l_ter As ter_tercero = f_ter_crear("1", "1")
+        Dim l_int_contacto As Integer = CInt(New samm_logica.Tercero().f_str_asignarcontactoAtercero(l_ter, c_int_admin, c_str_empresa, "DEMO").Split("|"c)(1))
+        Dim l_int_sucursal As Integer = CInt(New samcore.Sucursal(c_int_admin, c_str_empresa).f_str_sucursal(0, 0, l_ter.a_int_id, 1, 0, 1, l_ter.a_str_tercero, l_ter.a_str_tercero_nit & "-1",
+                                                                                                          "Ana", "555", "", "", "Calle 1", False, False, False, 0, 0).Split("|"c)(1))
+        tablas.f_int_ejecutar("insert into ter_contacto_sucursal (active, empresa, id_contacto, id_sucursal) values (1, 1, @p0, @p1)", Nothing, l_int_contacto, l_int_sucursal)
+        tablas.f_int_ejecutar("update ter_contacto set id_usuario=4, id_cargoContacto=2, accesoActivo=1 where id=@p0", Nothing, l_int_contacto)
+        l_ter.a_str_contacto = f_str_unico("Nuevo")
+        l_ter.a_str_telefono = "777"
+        l_ter.a_str_email = "nuevo@x.com"
+        l_ter.a_str_direccion = "Calle 2"
+
+        Call New samm_componentes.controles_seg_ter_tercero().editarContacto(l_int_sucursal, l_int_contacto, l_ter)
+        Dim l_con As New ter_contacto(l_int_contacto, -1)
+        Assert.Equal({l_ter.a_str_contacto, "777", "nuevo@x.com", "Calle 2"}, {l_con.a_str_contacto, l_con.a_str_telefono, l_con.a_str_Email, l_con.a_str_Direccion})
+        Assert.Equal({l_ter.a_int_id, 0, 0}, {l_con.a_int_id_tercero, l_con.a_int_id_usuario, l_con.a_int_id_cargoContacto})
+        Assert.False(l_con.a_bol_accesoActivo)
+    End Sub
 End Class
