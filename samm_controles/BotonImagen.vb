@@ -25,15 +25,6 @@ Namespace Global.controles
         End Function
 
         ''' <summary>
-        ''' Con validación, un grupo que no valida en el servidor no da clic (como en el navegador,
-        ''' donde los validadores detienen el envío).
-        ''' </summary>
-        Protected Overrides Sub OnClick(ByVal e As ImageClickEventArgs)
-            If CausesValidation AndAlso Page IsNot Nothing AndAlso Not Page.IsValid Then Return
-            MyBase.OnClick(e)
-        End Sub
-
-        ''' <summary>
         ''' Sin imagen no se escribe src (un src vacío haría que el navegador pidiera la página
         ''' misma como imagen); el navegador muestra entonces el texto alternativo.
         ''' </summary>

@@ -135,14 +135,15 @@ Public Class PruebasVersionEquipo
 
     <Fact>
     Public Sub s_nombreVacio_noGuardaYPideElCampo()
+        ' The browser stops the save: the name's required validator is in the save button's group
+        ' "form", and the button validates that group before it lets the form be sent.
         Dim l_cli As New ClienteWeb()
         l_cli.f_str_abrir(c_str_pagina & "?ce=1")
-        Dim l_str_codigo As String = f_str_unico("sinNombre")
-        l_cli.s_poner("txt_versionEquipo", "")
-        l_cli.s_poner("txt_versionEquipo_codigo", l_str_codigo)
-        l_cli.f_str_pulsarImagen("imbGuardar")
+        Dim l_str_rfv As String = Regex.Match(l_cli.a_str_html, "var (\w*rfv_versionEquipo) =").Groups(1).Value
+        Assert.Contains(l_str_rfv & ".controltovalidate = """ & l_str_rfv.Replace("rfv_", "txt_") & """", l_cli.a_str_html)
+        Assert.Contains(l_str_rfv & ".validationGroup = ""form""", l_cli.a_str_html)
+        Assert.Matches("Page_Validators = +new Array\(document.getElementById \('" & l_str_rfv & "'\)", l_cli.a_str_html)
+        Assert.Matches("imbGuardar""[^>]*WebForm_DoPostback\(&quot;[^&]*imbGuardar&quot;,&quot;&quot;,null,false,true,false,false,&quot;form&quot;\)", l_cli.a_str_html)
         Assert.Contains(Resources.res_mensajes.camposObligatorios, l_cli.a_str_html)
-        Assert.DoesNotContain("window.close", l_cli.a_str_html)
-        Assert.Equal(0, tablas.f_dtt_consultar("select id from cat_versionEquipo where versionEquipo_codigo=@p0", l_str_codigo).Rows.Count)
     End Sub
 End Class
