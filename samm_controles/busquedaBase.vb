@@ -7,7 +7,7 @@ Imports System.Data.Common
 ''' rfv_buscado. La lista y lo elegido se guardan en el ViewState.
 ''' </summary>
 Public MustInherit Class busquedaBase
-    Inherits CompositeControl
+    Inherits controlCompuesto
     Implements IPostBackEventHandler
 
 #Region "Eventos"
@@ -255,19 +255,6 @@ Public MustInherit Class busquedaBase
 #End Region
 
 #Region "Ciclo de vida"
-    Protected Overrides Sub OnInit(ByVal e As EventArgs)
-        MyBase.OnInit(e)
-        EnsureChildControls()
-    End Sub
-
-    ''' <summary>
-    ''' Busca también en los controles internos, creándolos si aún no existen.
-    ''' </summary>
-    Public Overrides Function FindControl(ByVal id As String) As Control
-        EnsureChildControls()
-        Return MyBase.FindControl(id)
-    End Function
-
     ''' <summary>
     ''' Lee las filas si hace falta y prepara lo que se dibuja según el modo: texto fijo
     ''' (a_str_texto en la búsqueda simple), deshabilitado o normal.

@@ -5,7 +5,7 @@ Imports System.Globalization
 ''' obligatorio y, si se pide, de rango.
 ''' </summary>
 Public Class controles_general_fechaAvanzada
-    Inherits CompositeControl
+    Inherits controlCompuesto
 
 #Region "Campos"
     Private Const c_str_formatoFecha As String = "dd/MM/yyyy"
@@ -214,16 +214,6 @@ Public Class controles_general_fechaAvanzada
         Controls.Add(rev_hora)
         Controls.Add(cv_rango)
     End Sub
-
-    Protected Overrides Sub OnInit(ByVal e As EventArgs)
-        MyBase.OnInit(e)
-        EnsureChildControls()
-    End Sub
-
-    Public Overrides Function FindControl(ByVal id As String) As Control
-        EnsureChildControls()
-        Return MyBase.FindControl(id)
-    End Function
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
         MyBase.OnPreRender(e)

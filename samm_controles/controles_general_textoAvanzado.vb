@@ -2,7 +2,7 @@
 ''' Texto de varias líneas (txt_texto) con ayuda en el bocadillo.
 ''' </summary>
 Public Class controles_general_textoAvanzado
-    Inherits CompositeControl
+    Inherits controlCompuesto
 
 #Region "Campos"
     Protected txt_texto As TextBox
@@ -56,16 +56,6 @@ Public Class controles_general_textoAvanzado
         txt_texto = New TextBox With {.ID = "txt_texto", .TextMode = TextBoxMode.MultiLine, .Rows = 4}
         Controls.Add(txt_texto)
     End Sub
-
-    Protected Overrides Sub OnInit(ByVal e As EventArgs)
-        MyBase.OnInit(e)
-        EnsureChildControls()
-    End Sub
-
-    Public Overrides Function FindControl(ByVal id As String) As Control
-        EnsureChildControls()
-        Return MyBase.FindControl(id)
-    End Function
 
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
         MyBase.OnPreRender(e)
