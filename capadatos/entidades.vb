@@ -583,6 +583,14 @@ Namespace samm_datos
         Public Shared Function f_dttter_tercero_listaprecios(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
             Return tablas.f_dtt_vista("ter_tercero_listaprecio", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
         End Function
+
+        ''' <summary>
+        ''' Deja activas para el tercero exactamente las listas de precios dadas (crea las que faltan y
+        ''' desactiva las demás). Devuelve "" o el error.
+        ''' </summary>
+        Public Function f_str_actualizarXtercero(p_lst_listas As IEnumerable(Of Integer), p_int_idTercero As Integer, p_str_empresa As String, p_str_licencia As String) As String
+            Return f_str_actualizarEnlaces("id_tercero", p_int_idTercero, "id_listaprecio", p_lst_listas, p_str_empresa, p_str_licencia)
+        End Function
     End Class
 #End Region
 

@@ -71,40 +71,7 @@ Public Class Tercero
     ''' </summary>
     Public Function f_str_asignarListasTercero(ByVal p_int_idTercero As Integer, ByVal p_str_lista As String, ByVal p_int_usuario As Integer,
                                                ByVal p_str_empresa As String, ByVal p_str_licencia As String) As String
-        Try
-            Dim l_hs_listas As New HashSet(Of Integer)(Miscelanea.f_intV_crearLista(p_str_lista).Where(Function(l_int) l_int > 0))
-            Using l_cnn As DbConnection = tablas.f_cnn_abrir()
-                Using l_tx As DbTransaction = l_cnn.BeginTransaction()
-                    Dim l_dtt As DataTable = tablas.f_dtt_consultarEnTx("select id, id_listaprecio, active from ter_tercero_listaprecio where id_tercero=@p0 order by id",
-                                                                        l_tx, p_int_idTercero)
-                    Dim l_hs_vistas As New HashSet(Of Integer)
-                    For Each l_dtr As DataRow In l_dtt.Rows
-                        Dim l_int_lista As Integer = f_int_valor(l_dtr("id_listaprecio"))
-                        Dim l_bol_activa As Boolean = l_hs_listas.Contains(l_int_lista) AndAlso l_hs_vistas.Add(l_int_lista)
-                        If l_bol_activa <> (f_int_valor(l_dtr("active")) <> 0) Then
-                            tablas.f_int_ejecutar("update ter_tercero_listaprecio set active=@p0, id_usuario_modifico=@p1, fechaModificacion=@p2 where id=@p3",
-                                                  l_tx, l_bol_activa, p_int_usuario, Now, f_int_valor(l_dtr("id")))
-                        End If
-                    Next
-                    For Each l_int_lista As Integer In l_hs_listas
-                        If l_hs_vistas.Contains(l_int_lista) Then Continue For
-                        Dim l_ter_listaprecio As New ter_tercero_listaprecio(p_int_usuario)
-                        l_ter_listaprecio.a_int_id_tercero = p_int_idTercero
-                        l_ter_listaprecio.a_int_id_listaprecio = l_int_lista
-                        l_ter_listaprecio.a_bol_active = True
-                        Dim l_str_error As String = l_ter_listaprecio.f_strInsertar(p_str_licencia, p_str_empresa, l_tx)
-                        If l_str_error <> "" Then
-                            l_tx.Rollback()
-                            Return l_str_error
-                        End If
-                    Next
-                    l_tx.Commit()
-                End Using
-            End Using
-            Return ""
-        Catch ex As Exception
-            Return ex.Message
-        End Try
+        Return New ter_tercero_listaprecio(p_int_usuario).f_str_actualizarXtercero(Miscelanea.f_intV_crearLista(p_str_lista), p_int_idTercero, p_str_empresa, p_str_licencia)
     End Function
 #End Region
 
