@@ -110,18 +110,6 @@ Public MustInherit Class busquedaBase
     End Property
 
     ''' <summary>
-    ''' Texto de ayuda que muestra el bocadillo al hacer clic o entrar en el campo ("" ninguno).
-    ''' </summary>
-    Public Property textoBocadillo() As String
-        Get
-            Return If(CStr(ViewState("textoBocadillo")), "")
-        End Get
-        Set(ByVal value As String)
-            ViewState("textoBocadillo") = value
-        End Set
-    End Property
-
-    ''' <summary>
     ''' Si se pueden elegir varias filas.
     ''' </summary>
     Protected MustOverride ReadOnly Property a_bol_multiple() As Boolean

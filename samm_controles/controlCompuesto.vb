@@ -5,6 +5,18 @@
 Public MustInherit Class controlCompuesto
     Inherits CompositeControl
 
+    ''' <summary>
+    ''' Texto de ayuda que muestra el bocadillo al hacer clic o entrar en el campo ("" ninguno).
+    ''' </summary>
+    Public Property TextoBocadillo() As String
+        Get
+            Return If(CStr(ViewState("TextoBocadillo")), "")
+        End Get
+        Set(ByVal value As String)
+            ViewState("TextoBocadillo") = value
+        End Set
+    End Property
+
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
         MyBase.OnInit(e)
         EnsureChildControls()

@@ -150,18 +150,6 @@ Public Class controles_general_fechaAvanzada
     End Property
 
     ''' <summary>
-    ''' Texto de ayuda que muestra el bocadillo ("" ninguno).
-    ''' </summary>
-    Public Property TextoBocadillo() As String
-        Get
-            Return If(CStr(ViewState("TextoBocadillo")), "")
-        End Get
-        Set(ByVal value As String)
-            ViewState("TextoBocadillo") = value
-        End Set
-    End Property
-
-    ''' <summary>
     ''' La clase de estilo de txt_fecha.
     ''' </summary>
     Public Overrides Property CssClass() As String

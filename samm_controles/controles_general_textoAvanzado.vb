@@ -36,18 +36,6 @@ Public Class controles_general_textoAvanzado
             txt_texto.CssClass = value
         End Set
     End Property
-
-    ''' <summary>
-    ''' Texto de ayuda que muestra el bocadillo ("" ninguno).
-    ''' </summary>
-    Public Property TextoBocadillo() As String
-        Get
-            Return If(CStr(ViewState("TextoBocadillo")), "")
-        End Get
-        Set(ByVal value As String)
-            ViewState("TextoBocadillo") = value
-        End Set
-    End Property
 #End Region
 
 #Region "Ciclo de vida"
