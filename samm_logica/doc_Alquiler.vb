@@ -20,7 +20,8 @@ Public NotInheritable Class doc_Alquiler
     ''' El valor por cobrar del pago p_obj_pago cambió de p_dbl_valorPorCobrarAnterior al actual: los demás
     ''' pagos del mismo alquiler aún sin facturar (fecha_factura_ff 1900-01-01) absorben la diferencia en
     ''' partes iguales, así el total del alquiler no cambia. Si ninguno puede absorberla o alguno quedaría
-    ''' negativo, no cambia nada y devuelve la clave de res_mensajes que dice por qué; si no, "".
+    ''' negativo, el pago vuelve a su valor anterior, los demás no cambian y devuelve la clave de
+    ''' res_mensajes que dice por qué; si no, "".
     ''' </summary>
     Public Shared Function f_str_recalcularDetallePagos(ByVal p_obj_pago As equ_pagoAlquiler, ByVal p_dbl_valorPorCobrarAnterior As Double,
                                                         ByVal p_str_empresa As String, ByVal p_str_licencia As String, ByVal p_int_usuario As Integer) As String
@@ -37,13 +38,13 @@ Public NotInheritable Class doc_Alquiler
                     For Each l_dtr As DataRow In l_dtt.Rows
                         If f_dat_valor(l_dtr("fecha_factura_ff")).Date = m_dat_sinFecha Then l_lst_pendientes.Add(l_dtr)
                     Next
-                    If l_lst_pendientes.Count = 0 Then Return m_str_sinPagosPendientes
+                    If l_lst_pendientes.Count = 0 Then Return f_str_rechazar(p_obj_pago, p_dbl_valorPorCobrarAnterior, m_str_sinPagosPendientes, l_tx)
 
                     Dim l_dbl_parte As Double = l_dbl_diferencia / l_lst_pendientes.Count
                     Dim l_lst_nuevos As New List(Of Double)
                     For Each l_dtr As DataRow In l_lst_pendientes
                         Dim l_dbl_nuevo As Double = Math.Round(f_dbl_valor(l_dtr("valorPorCobrar")) - l_dbl_parte, 10)
-                        If l_dbl_nuevo < 0 Then Return m_str_pagoNegativo
+                        If l_dbl_nuevo < 0 Then Return f_str_rechazar(p_obj_pago, p_dbl_valorPorCobrarAnterior, m_str_pagoNegativo, l_tx)
                         l_lst_nuevos.Add(l_dbl_nuevo)
                     Next
 
@@ -58,6 +59,18 @@ Public NotInheritable Class doc_Alquiler
         Catch ex As Exception
             Return ex.Message
         End Try
+    End Function
+
+    ''' <summary>
+    ''' El cambio no se acepta: el pago, ya guardado con el valor nuevo, vuelve al anterior. Devuelve la
+    ''' clave de res_mensajes que dice por qué.
+    ''' </summary>
+    Private Shared Function f_str_rechazar(ByVal p_obj_pago As equ_pagoAlquiler, ByVal p_dbl_valorPorCobrarAnterior As Double,
+                                           ByVal p_str_clave As String, ByVal p_tx As DbTransaction) As String
+        p_obj_pago.a_dbl_valorPorCobrar = p_dbl_valorPorCobrarAnterior
+        tablas.f_int_ejecutar("update equ_pagoAlquiler set valorPorCobrar=@p0 where id=@p1", p_tx, p_dbl_valorPorCobrarAnterior, p_obj_pago.a_int_id)
+        p_tx.Commit()
+        Return p_str_clave
     End Function
 
 End Class

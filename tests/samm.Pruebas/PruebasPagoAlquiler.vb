@@ -112,17 +112,17 @@ Public Class PruebasPagoAlquiler
         l_cli.f_str_abrir(c_str_pagina & "?id=" & l_pag.a_int_id)
         l_cli.s_poner("txt_valorPorCobrar", "$1,160.00")
         l_cli.f_str_pulsarImagen("imbGuardar")
-        ' 1,060 more than before: too much for the two pending payments.
-        Assert.Equal(1160.0, f_dbl_valor(l_pag.a_int_id), 6)
+        ' 1,060 more than before: too much for the two pending payments, so the payment keeps its amount.
+        Assert.Equal(100.0, f_dbl_valor(l_pag.a_int_id), 6)
         Assert.Equal(100.0, f_dbl_valor(l_pag2.a_int_id), 6)
         Assert.Equal("El cambio deja un pago con valor negativo.", f_str_mensaje(l_cli))
         Assert.DoesNotContain("window.close()", l_cli.a_str_html)
 
         l_cli.f_str_abrir(c_str_pagina & "?id=" & l_pag.a_int_id)
-        Assert.Equal("$1,160.00", l_cli.f_str_valor("txt_valorPorCobrar"))
-        l_cli.s_poner("txt_valorPorCobrar", "$1,220.00")
+        Assert.Equal("$100.00", l_cli.f_str_valor("txt_valorPorCobrar"))
+        l_cli.s_poner("txt_valorPorCobrar", "$160.00")
         l_cli.f_str_pulsarImagen("imbGuardar")
-        Assert.Equal(1220.0, f_dbl_valor(l_pag.a_int_id), 6)
+        Assert.Equal(160.0, f_dbl_valor(l_pag.a_int_id), 6)
         Assert.Equal(70.0, f_dbl_valor(l_pag2.a_int_id), 6)
         Assert.Equal(70.0, f_dbl_valor(l_pag3.a_int_id), 6)
         Assert.Equal("", f_str_mensaje(l_cli))

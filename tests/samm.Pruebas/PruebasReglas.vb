@@ -72,9 +72,11 @@ Public Class PruebasReglas
         Assert.Equal(70.0, New equ_pagoAlquiler(l_pag3.a_int_id, -1).a_dbl_valorPorCobrar, 6)
         Assert.Equal(100.0, New equ_pagoAlquiler(l_facturado.a_int_id, -1).a_dbl_valorPorCobrar, 6)
 
-        ' A pending payment would fall below zero: nothing changes.
+        ' A pending payment would fall below zero: the saved change goes back, nothing else changes.
         l_pag.a_dbl_valorPorCobrar = 400
+        Assert.Equal("", l_pag.f_strActualizar())
         Assert.Equal("pagoNegativo", doc_Alquiler.f_str_recalcularDetallePagos(l_pag, 160, c_str_empresa, "DEMO", c_int_admin))
+        Assert.Equal(160.0, New equ_pagoAlquiler(l_pag.a_int_id, -1).a_dbl_valorPorCobrar, 6)
         Assert.Equal(70.0, New equ_pagoAlquiler(l_pag2.a_int_id, -1).a_dbl_valorPorCobrar, 6)
 
         ' No other payment is pending.
