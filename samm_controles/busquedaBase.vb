@@ -290,13 +290,17 @@ Public MustInherit Class busquedaBase
         End If
         lst_listado.s_atributo("onchange", l_str_cambio)
 
-        ' El enlace abre el formulario de la tabla (/forms/<módulo>/<tabla>.aspx) con nx=<ID>; al
-        ' guardar, ese formulario llama a capturarNuevoID en esta ventana, que ejecuta la función
-        ' s_busquedaAvanzada_<ID> de abajo.
+        ' El enlace abre el formulario de la tabla (/forms/<módulo>/<tabla>.aspx), si el sitio lo
+        ' tiene, con nx=<ID>; al guardar, ese formulario llama a capturarNuevoID en esta ventana, que
+        ' ejecuta la función s_busquedaAvanzada_<ID> de abajo. Si es el formulario de esta misma
+        ' página, conserva su modo f (f=c: causas).
         Dim l_str_tabla As String = a_str_tabla
-        lnk_nuevo.Visible = Not a_bol_deshabilitar AndAlso Not l_bol_fijo AndAlso l_str_tabla.Contains("_")
+        Dim l_str_pagina As String = If(l_str_tabla.Contains("_"), ResolveUrl("~/forms/" & l_str_tabla.Substring(0, l_str_tabla.IndexOf("_"c)) & "/" & l_str_tabla & ".aspx"), "")
+        lnk_nuevo.Visible = Not a_bol_deshabilitar AndAlso Not l_bol_fijo AndAlso l_str_pagina <> "" AndAlso IO.File.Exists(Context.Server.MapPath(l_str_pagina))
         If lnk_nuevo.Visible Then
-            lnk_nuevo.NavigateUrl = ResolveUrl("~/forms/" & l_str_tabla.Substring(0, l_str_tabla.IndexOf("_"c)) & "/" & l_str_tabla & ".aspx?nx=" & HttpUtility.UrlEncode(ID))
+            Dim l_str_modo As String = Page.Request.QueryString("f")
+            lnk_nuevo.NavigateUrl = l_str_pagina & "?nx=" & HttpUtility.UrlEncode(ID) &
+                If(l_str_modo <> "" AndAlso String.Equals(l_str_pagina, Page.Request.Path, StringComparison.OrdinalIgnoreCase), "&f=" & HttpUtility.UrlEncode(l_str_modo), "")
             lnk_nuevo.Attributes("onclick") = "window.open(this.href,'_blank','width=900,height=650,scrollbars=yes,resizable=yes');return false;"
         End If
         If Page IsNot Nothing Then

@@ -11,10 +11,15 @@ Public Class controles_general_fechaAvanzada
     Private Const c_str_formatoFecha As String = "dd/MM/yyyy"
     Private Const c_str_formatoHora As String = "HH:mm"
     ''' <summary>
-    ''' Los validadores de la fecha no van en el grupo "form" del botón guardar: avisan junto al campo
-    ''' cuando cambia, y el formulario decide al guardar qué hacer con una fecha que falta.
+    ''' Los validadores de formato y de fecha obligatoria no van en el grupo "form" del botón guardar:
+    ''' avisan junto al campo cuando cambia, y el formulario decide al guardar qué hacer con una fecha
+    ''' que falta.
     ''' </summary>
     Private Const c_str_grupoValidacion As String = ""
+    ''' <summary>
+    ''' El de rango sí va en el grupo "form": una fecha fuera del rango no se guarda (una vacía lo pasa).
+    ''' </summary>
+    Private Const c_str_grupoRango As String = "form"
 
     ''' <summary>
     ''' Valida en el navegador el rango de un CustomValidator cuyo span lleva data-minimo y
@@ -192,7 +197,7 @@ Public Class controles_general_fechaAvanzada
             .Text = "*", .ErrorMessage = "La hora debe tener la forma hh:mm.", .ValidationGroup = c_str_grupoValidacion, .CssClass = "validador",
             .ValidationExpression = "^\s*([01]?[0-9]|2[0-3]):[0-5][0-9]\s*$"}
         cv_rango = New CustomValidator With {.ID = "cv_rango", .ControlToValidate = "txt_fecha", .Display = ValidatorDisplay.Dynamic,
-            .ErrorMessage = "La fecha está fuera del rango permitido.", .ValidationGroup = c_str_grupoValidacion, .CssClass = "validador",
+            .ErrorMessage = "La fecha está fuera del rango permitido.", .ValidationGroup = c_str_grupoRango, .CssClass = "validador",
             .ClientValidationFunction = "fechaAvanzada_validarRango", .Enabled = False}
         AddHandler cv_rango.ServerValidate, AddressOf s_cv_rango_ServerValidate
         Controls.Add(txt_fecha)

@@ -3,7 +3,8 @@
 ''' dos métodos públicos del formulario de comentarios (por enlace tardío: samm_web no conoce su
 ''' clase) en la primera petición: con ?prg=N pone el técnico de esa programación en la grilla de
 ''' técnicos; con ?id=N deja en el campo oculto comentarioUsuarios los usuarios del comentario y
-''' de sus recordatorios.
+''' de sus recordatorios. Nuevo y los enlaces de la grilla de una página abierta solo con ?id=N
+''' llevan d, el documento de ese comentario.
 ''' </summary>
 Public Class paginaDocumentoComentario
     Inherits paginaFormulario
@@ -27,6 +28,15 @@ Public Class paginaDocumentoComentario
 
         If Integer.TryParse(Request.QueryString("id"), l_int_id) Then
             ClientScript.RegisterHiddenField("comentarioUsuarios", CStr(l_obj_formulario.f_str_comentarioUsuarios(l_int_id)))
+        End If
+    End Sub
+#End Region
+
+#Region "Métodos"
+    Protected Overrides Sub s_completarConsulta(ByVal p_nvc_consulta As NameValueCollection)
+        Dim l_int_id As Integer
+        If p_nvc_consulta("d") Is Nothing AndAlso Integer.TryParse(p_nvc_consulta("id"), l_int_id) Then
+            p_nvc_consulta("d") = New capadatos.samm_datos.doc_documentoComentario(l_int_id, -1).a_int_id_documento.ToString()
         End If
     End Sub
 #End Region

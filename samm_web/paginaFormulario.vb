@@ -86,14 +86,11 @@ Public Class paginaFormulario
 
 #Region "Eventos"
     ''' <summary>
-    ''' Nuevo: estado de edición, sin registro y con los campos vacíos.
+    ''' Nuevo: la página se abre de nuevo con la misma consulta sin id, como recién abierta (las
+    ''' búsquedas que fija la consulta, como gas, alq, ce, f o d, conservan su valor).
     ''' </summary>
     Private Sub m_btn_nuevo_Click(ByVal sender As Object, ByVal e As EventArgs) Handles m_btn_nuevo.Click
-        m_frm_formulario.a_int_idRegistroSeleccionado = 0
-        m_frm_formulario.a_int_idRegistroDuplicar = 0
-        m_frm_formulario.a_str_uid = ""
-        m_frm_formulario.s_limpiarControles()
-        m_frm_formulario.a_enu_estadoFormulario = enu_estadoFormulario.insertando
+        Response.Redirect(f_str_urlRegistro(0))
     End Sub
 
     ''' <summary>
@@ -168,17 +165,24 @@ Public Class paginaFormulario
     End Sub
 
     ''' <summary>
-    ''' La dirección de esta página con id=N, conservando los demás valores de la consulta (por
-    ''' ejemplo f=c o d=N).
+    ''' La dirección de esta página con id=N (sin id si N es 0), conservando los demás valores de la
+    ''' consulta (por ejemplo f=c o d=N).
     ''' </summary>
     Private Function f_str_urlRegistro(ByVal p_int_id As Integer) As String
         Dim l_nvc_consulta As NameValueCollection = HttpUtility.ParseQueryString(Request.Url.Query)
+        s_completarConsulta(l_nvc_consulta)
         l_nvc_consulta.Remove("id")
         l_nvc_consulta.Remove("usuario")
-        l_nvc_consulta("id") = p_int_id.ToString()
+        If p_int_id > 0 Then l_nvc_consulta("id") = p_int_id.ToString()
         ' Con la ruta completa: Mono resuelve mal un enlace que es solo "?id=N".
         Return Request.Path & "?" & l_nvc_consulta.ToString()
     End Function
+
+    ''' <summary>
+    ''' Agrega a la consulta lo que la página deduce del registro abierto (?id) y necesita sin él.
+    ''' </summary>
+    Protected Overridable Sub s_completarConsulta(ByVal p_nvc_consulta As NameValueCollection)
+    End Sub
 
     Private Function f_btn_crearBoton(ByVal p_str_id As String, ByVal p_str_texto As String) As Button
         Return New Button With {.ID = p_str_id, .Text = p_str_texto, .CausesValidation = False, .CssClass = "btn_pagina"}

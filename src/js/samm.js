@@ -49,8 +49,9 @@ document.onmousedown = ocultar_bocadillo;
 
 /**
  * Deja pasar solo dígitos, las teclas de control y los caracteres permitidos. Llamada:
- * pulsaNumero(event, id[, negativos, decimales, permitidos]); negativos deja '-', decimales deja
- * '.' y ','; permitidos es una cadena de caracteres más. Si la tecla no vale, la anula y responde false.
+ * pulsaNumero(event, id[, negativos, decimales, permitidos]); negativos deja '-', decimales (sí si se
+ * omite) deja '.' y ','; permitidos es una cadena de caracteres más. Si la tecla no vale, la anula y
+ * responde false.
  */
 function pulsaNumero(p_evento, p_id, p_negativos, p_decimales, p_permitidos) {
     var e = p_evento || window.event;
@@ -60,7 +61,7 @@ function pulsaNumero(p_evento, p_id, p_negativos, p_decimales, p_permitidos) {
     var c = String.fromCharCode(l_k);
     var l_validos = '0123456789' + (p_permitidos || '');
     if (p_negativos) l_validos += '-';
-    if (p_decimales) l_validos += '.,';
+    if (p_decimales || p_decimales === undefined) l_validos += '.,';
     if (l_validos.indexOf(c) >= 0) return true;
     if (e.preventDefault) e.preventDefault();
     e.returnValue = false;

@@ -23,10 +23,12 @@ Public Class PruebasDetalleGasto
         Return l_det
     End Function
 
-    ''' <summary>A new line posted from ?gas=N with catalogue 3, cantidad 2 and OTs 4 and 5.</summary>
-    Private Shared Function f_cli_guardar(ByVal p_str_nombre As String, ByVal p_str_consulta As String) As ClienteWeb
+    ''' <summary>A new line posted from ?gas=N with catalogue 3, cantidad 2 and OTs 4 and 5 (after Nuevo
+    ''' on the line p_int_abierta, if given).</summary>
+    Private Shared Function f_cli_guardar(ByVal p_str_nombre As String, ByVal p_str_consulta As String, Optional ByVal p_int_abierta As Integer = 0) As ClienteWeb
         Dim l_cli As New ClienteWeb()
-        l_cli.f_str_abrir(c_str_pagina & p_str_consulta)
+        l_cli.f_str_abrir(c_str_pagina & p_str_consulta & If(p_int_abierta > 0, "&id=" & p_int_abierta, ""))
+        If p_int_abierta > 0 Then l_cli.f_str_pulsar("btn_nuevo")
         l_cli.s_poner("txt_detalleGasto", p_str_nombre)
         l_cli.s_poner("txt_cantidad", "2")
         l_cli.s_poner("bus_catalogo$lst_listado", "3")
@@ -89,11 +91,12 @@ Public Class PruebasDetalleGasto
     <Fact>
     Public Sub s_guardarConDosOts_enlazaRepartidoYCierra()
         Dim l_str_nombre As String = f_str_unico("linea-ope")
-        Dim l_cli As ClienteWeb = f_cli_guardar(l_str_nombre, "?gas=2")
+        Dim l_cli As ClienteWeb = f_cli_guardar(l_str_nombre, "?gas=2", f_det_crear(1, 1, 3, Today).a_int_id)
         Assert.Contains("window.close();", l_cli.a_str_html)
         Dim l_int_id As Integer, l_dbl_valor As Double
         Dim l_dtt As DataTable = f_dtt_enlaces(l_str_nombre, l_int_id, l_dbl_valor)
         Assert.Equal(50000.0, l_dbl_valor, 6)
+        Assert.Equal(2, New gas_detalleGasto(l_int_id, -1).a_int_id_gasto)
         Assert.Equal(2, l_dtt.Rows.Count)
         For l_int_i As Integer = 0 To 1
             Assert.Equal(4 + l_int_i, CInt(l_dtt.Rows(l_int_i)("id_documento_ot")))

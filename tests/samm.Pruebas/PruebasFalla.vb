@@ -101,12 +101,15 @@ Public Class PruebasFalla
             Assert.Equal(l_par.Item3, CInt(l_dtt.Rows(0)("id_falla")))
         Next
 
-        l_cli.f_str_abrir(c_str_pagina & "?f=c&nx=bus_causa")
+        ' The parent lookup's "+" opens the form in the page's mode: a cause.
+        l_cli.f_str_abrir(c_str_pagina & "?f=c")
+        l_cli.f_str_abrir(Net.WebUtility.HtmlDecode(Regex.Match(l_cli.a_str_html, "href=""([^""]*)"">\+</a>").Groups(1).Value))
         Dim l_str_otra As String = f_str_unico("desdeBusqueda")
         l_cli.s_poner("txt_falla", l_str_otra)
         l_cli.f_str_pulsarImagen("imbGuardar")
         Dim l_int_id As Integer = CInt(f_dtt_guardada(l_str_otra).Rows(0)("id"))
-        Assert.Contains("window.opener.capturarNuevoID('" & l_int_id & "','s_busquedaAvanzada_bus_causa()');window.close()", l_cli.a_str_html)
+        Assert.Equal(2, CInt(f_dtt_guardada(l_str_otra).Rows(0)("id_tipoFalla")))
+        Assert.Contains("window.opener.capturarNuevoID('" & l_int_id & "','s_busquedaAvanzada_bus_fallaPadre()');window.close()", l_cli.a_str_html)
     End Sub
 
     <Fact>

@@ -1,6 +1,6 @@
-/* Detalle de gasto (detalleGasto.ascx): al cambiar la cantidad, el valor es la cantidad por el
-   precio unitario guardado en el campo oculto hid_hidPrecio. Los campos se buscan por el final de
-   su id. */
+/* Detalle de gasto (detalleGasto.ascx): al cambiar la cantidad en edición, el valor es la cantidad
+   por el precio unitario guardado en el campo oculto hid_hidPrecio (en búsqueda son rangos y no se
+   tocan). Los campos se buscan por el final de su id. */
 (function () {
     if (window.m_bol_gastoCargado) return;
     window.m_bol_gastoCargado = true;
@@ -26,7 +26,8 @@
         var l_cantidad = f_el_porSufijo('txt_cantidad');
         var l_precio = f_el_porSufijo('hid_hidPrecio');
         var l_valor = f_el_porSufijo('txt_valor');
-        if (!l_cantidad || !l_precio || !l_valor) return;
+        var l_estado = f_el_porSufijo('hddEstadoFormulario');
+        if (!l_cantidad || !l_precio || !l_valor || (l_estado && l_estado.value !== '1')) return;
         var l_dbl_precio = f_dbl_numero(l_precio.value);
         var l_dbl_cantidad = f_dbl_numero(l_cantidad.value);
         if (l_dbl_precio === null || l_precio.value === '') return;
