@@ -3,8 +3,8 @@
 ''' dos métodos públicos del formulario de comentarios (por enlace tardío: samm_web no conoce su
 ''' clase) en la primera petición: con ?prg=N pone el técnico de esa programación en la grilla de
 ''' técnicos; con ?id=N deja en el campo oculto comentarioUsuarios los usuarios del comentario y
-''' de sus recordatorios. Nuevo y los enlaces de la grilla de una página abierta solo con ?id=N
-''' llevan d, el documento de ese comentario.
+''' de sus recordatorios. Nuevo en una página abierta solo con ?id=N lleva d, el documento de ese
+''' comentario.
 ''' </summary>
 Public Class paginaDocumentoComentario
     Inherits paginaFormulario

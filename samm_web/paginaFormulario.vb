@@ -165,12 +165,12 @@ Public Class paginaFormulario
     End Sub
 
     ''' <summary>
-    ''' La dirección de esta página con id=N (sin id si N es 0), conservando los demás valores de la
-    ''' consulta (por ejemplo f=c o d=N).
+    ''' La dirección de esta página con id=N (sin id si N es 0, completada por s_completarConsulta),
+    ''' conservando los demás valores de la consulta (por ejemplo f=c o d=N).
     ''' </summary>
     Private Function f_str_urlRegistro(ByVal p_int_id As Integer) As String
         Dim l_nvc_consulta As NameValueCollection = HttpUtility.ParseQueryString(Request.Url.Query)
-        s_completarConsulta(l_nvc_consulta)
+        If p_int_id = 0 Then s_completarConsulta(l_nvc_consulta)
         l_nvc_consulta.Remove("id")
         l_nvc_consulta.Remove("usuario")
         If p_int_id > 0 Then l_nvc_consulta("id") = p_int_id.ToString()
@@ -179,7 +179,7 @@ Public Class paginaFormulario
     End Function
 
     ''' <summary>
-    ''' Agrega a la consulta lo que la página deduce del registro abierto (?id) y necesita sin él.
+    ''' Agrega a la consulta de Nuevo lo que la página deduce del registro abierto (?id) y necesita sin él.
     ''' </summary>
     Protected Overridable Sub s_completarConsulta(ByVal p_nvc_consulta As NameValueCollection)
     End Sub
