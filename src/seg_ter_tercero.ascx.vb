@@ -141,6 +141,10 @@ Public Class controles_seg_ter_tercero
 
     Protected Sub rbl_esProspecto_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rbl_esProspecto.SelectedIndexChanged
         s_cambiarEstilo()
+        ' With help on, the bubble the click opened shows again after this postback.
+        If chb_ayudaCampo.Checked Then
+            CType(Me.Page.Master, samm_web.MasterPage).s_aplicarScript(Me, "s_mostrarBocadillo({target:document.getElementById('" & rbl_esProspecto.ClientID & "')},'" & Resources.res_campoAyuda.ter_tercero_esprospecto & "')", False)
+        End If
     End Sub
 #End Region
 
@@ -324,14 +328,14 @@ Public Class controles_seg_ter_tercero
         txt_representante.Text = ""
         txt_notas.Texto = ""
         txt_tercero_nombreCorto.Text = ""
-        ' Setting Nothing clears the selection, leaving SelectedValue empty. Both saving and
+        ' ClearSelection leaves SelectedValue empty on Mono too (Nothing does not). Both saving and
         ' filtering treat an empty value as not set.
-        rbl_esCliente.SelectedValue = Nothing
-        rbl_esProveedor.SelectedValue = Nothing
-        rbl_esTransportador.SelectedValue = Nothing
-        rbl_esFabricante.SelectedValue = Nothing
-        rbl_esEmpresaPropia.SelectedValue = Nothing
-        rbl_esProspecto.SelectedValue = Nothing
+        rbl_esCliente.ClearSelection()
+        rbl_esProveedor.ClearSelection()
+        rbl_esTransportador.ClearSelection()
+        rbl_esFabricante.ClearSelection()
+        rbl_esEmpresaPropia.ClearSelection()
+        rbl_esProspecto.ClearSelection()
         txt_clasificacion.Text = ""
     End Sub
 
@@ -584,8 +588,9 @@ Public Class controles_seg_ter_tercero
         Else
             '--Si el registro del tercero ya se almaceno en base de datos
             If l_ter_tercero.a_int_id > 0 Then
-                'Se actualizan las listas de precio
+                'Se actualizan las listas de precio y los sectores (los no marcados quedan inactivos)
                 l_error = New samm_logica.Tercero().f_str_asignarListasTercero(l_ter_tercero.a_int_id, Me.bus_listaprecios.ValorSeleccionado, web.f_int_usuarioActual, web.f_str_empresaActual, web.f_str_licencia(True))
+                l_error = New capadatos.samm_datos.ter_tercero_sector(web.f_int_usuarioActual).f_str_actualizarXtercero(samm_logica.Miscelanea.f_intV_crearLista(bus_sector.ValorSeleccionado), l_ter_tercero.a_int_id, web.f_str_empresaActual("ter_tercero"), web.f_str_licencia(True))
             End If
             ' On update, the record fields have already been copied onto the loaded entity above.
             l_error = l_ter_tercero.f_strActualizar(Nothing)
@@ -621,7 +626,7 @@ Public Class controles_seg_ter_tercero
                 Else
                     CType(Me.Page.Master, samm_web.MasterPage).s_aplicarScript(Me, "window.close();", False)
                 End If
-                ' Sectors are written only in this insert branch, after the tercero has its id.
+                ' On insert, sectors are written here, after the tercero has its id.
                 ' bus_sector holds a comma-separated id list that is turned into an integer list
                 ' here.
                 If l_error = "" And bus_sector.ValorSeleccionado <> "" Then

@@ -156,16 +156,18 @@ Public Class PruebasTercero
 
     <Fact>
     Public Sub s_actualizar_guardaCamposYListas()
-        Dim l_ter As ter_tercero = f_ter_crear("1", "1,-3")
+        Dim l_ter As ter_tercero = f_ter_crear("2", "1,-3")
         Dim l_cli As New ClienteWeb()
         l_cli.f_str_abrir(c_str_pagina & "?id=" & l_ter.a_int_id)
-        s_poner(l_cli, "txt_telefono=300|bus_zona$lst_listado=2|rbl_esProveedor=1|bus_listaprecios$lst_listado=2" & c_str_nul & "3")
+        s_poner(l_cli, "txt_telefono=300|bus_zona$lst_listado=2|rbl_esProveedor=1|bus_listaprecios$lst_listado=2" & c_str_nul & "3|bus_sector$lst_listado=3")
         l_cli.f_str_pulsarImagen("imbGuardar")
         Assert.Contains("window.close();", l_cli.a_str_html)
         ' The notes stay empty: the multi-line box gives back no indentation.
         Assert.Equal(l_ter.a_str_tercero & "|300|2|1|", f_str_fila("ter_tercero", "tercero,telefono,id_zona,esProveedor,notas", l_ter.a_int_id))
         Assert.Equal("2,3", f_str_activas("listaprecio", l_ter.a_int_id))
         Assert.Equal("1,2,3", f_str_col("select id_listaprecio from ter_tercero_listaprecio where id_tercero=@p0 order by 1", l_ter.a_int_id))
+        ' Comercio becomes Servicios: its row stays, inactive.
+        Assert.Equal({"3", "2,3"}, {f_str_activas("sector", l_ter.a_int_id), f_str_col("select id_sector from ter_tercero_sector where id_tercero=@p0 order by 1", l_ter.a_int_id)})
     End Sub
 
     <Fact>
@@ -191,16 +193,23 @@ Public Class PruebasTercero
         Dim l_ter As ter_tercero = f_ter_crear("1", "1")
         Dim l_str_web As String = f_str_unico("o'buscado")
         tablas.f_int_ejecutar("update ter_tercero set website=@p0, esProspecto=1 where id=@p1", Nothing, "www." & l_str_web, l_ter.a_int_id)
+        Dim l_fn_filas As Func(Of String, IEnumerable(Of String)) = Function(h) Regex.Matches(h, "\?id=\d+"">[^<]*").Cast(Of Match).Select(Function(m) m.Value)
         Dim l_cli As New ClienteWeb()
-        l_cli.f_str_abrir(c_str_pagina)
+        ' From an open record that is no prospect: Buscar clears its yes/no lists as well.
+        l_cli.f_str_abrir(c_str_pagina & "?id=1")
         l_cli.f_str_pulsar("btn_buscar")
         Assert.Contains(">Búsqueda<", l_cli.a_str_html)
-        s_poner(l_cli, "txt_website=" & l_str_web & "|rbl_esCliente=1|rbl_esProspecto=1")
+        s_poner(l_cli, "txt_website=" & l_str_web & "|rbl_esCliente=1")
         l_cli.f_str_pulsarImagen("imbGuardar")
-        Assert.Equal({"?id=" & l_ter.a_int_id & """>" & l_ter.a_str_tercero}, Regex.Matches(l_cli.a_str_html, "\?id=\d+"">[^<]*").Cast(Of Match).Select(Function(m) m.Value))
+        Assert.Equal({"?id=" & l_ter.a_int_id & """>" & l_ter.a_str_tercero}, l_fn_filas(l_cli.a_str_html))
         l_cli.s_poner("rbl_esProspecto", "0")
         l_cli.f_str_pulsarImagen("imbGuardar")
-        Assert.DoesNotMatch("\?id=\d+""", l_cli.a_str_html)
+        Assert.Empty(l_fn_filas(l_cli.a_str_html))
+        ' Buscar again: the earlier search's lists no longer filter.
+        l_cli.f_str_pulsar("btn_buscar")
+        l_cli.s_poner("txt_website", l_str_web)
+        l_cli.f_str_pulsarImagen("imbGuardar")
+        Assert.Equal({"?id=" & l_ter.a_int_id & """>" & l_ter.a_str_tercero}, l_fn_filas(l_cli.a_str_html))
     End Sub
 
     <Fact>
@@ -212,9 +221,16 @@ Public Class PruebasTercero
         For Each l_str As String In {"Indique si el tercero es cliente.", "Indique si el tercero es un prospecto.", "Zona donde se ubica el tercero."}
             Assert.Contains("onclick=""javascript:s_mostrarBocadillo(event,&#39;" & l_str & "&#39;)""", l_cli.a_str_html)
         Next
+        ' The prospect list posts back: the bubble its click opened shows again.
+        l_cli.s_poner("rbl_esProspecto", "1")
+        l_cli.f_str_postback("rbl_esProspecto")
+        Assert.Matches("s_mostrarBocadillo\(\{target:document\.getElementById\('\w*_rbl_esProspecto'\)\},'Indique si el tercero es un prospecto\.'\)", l_cli.a_str_html)
         l_cli.a_dic_campos.Remove(l_cli.f_str_nombre("chb_ayudaCampo"))
         l_cli.f_str_postback("chb_ayudaCampo")
         Assert.DoesNotContain("s_mostrarBocadillo", Regex.Replace(l_cli.a_str_html, "<script.*?</script>", "", RegexOptions.Singleline))
+        l_cli.s_poner("rbl_esProspecto", "0")
+        l_cli.f_str_postback("rbl_esProspecto")
+        Assert.DoesNotContain("s_mostrarBocadillo", l_cli.a_str_html)
     End Sub
 
     ''' <summary>
