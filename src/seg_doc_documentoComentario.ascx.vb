@@ -38,8 +38,6 @@ Partial Class controles_seg_doc_documentoComentario
             s_inicializarControles()
         End If
 
-        s_validarEditar()
-
     End Sub
 
     Protected Sub imbGuardar_Click(ByVal sender As Object, ByVal e As System.Web.UI.ImageClickEventArgs) Handles imbGuardar.Click
@@ -263,7 +261,7 @@ Partial Class controles_seg_doc_documentoComentario
 
             Dim m_doc_documento As New capadatos.samm_datos.doc_documento(l_documentoComentario.a_int_id_documento, -1)
 
-            If l_documentoComentario.a_bol_recordar Then
+            If Not l_documentoComentario.a_bol_recordar And Not l_documentoComentario.a_bol_cerrada Then
                 rbl_recordar.SelectedValue = 1
 
                 tr_fechaRecordar.Attributes("style") = "display:"
@@ -315,6 +313,8 @@ Partial Class controles_seg_doc_documentoComentario
 
         If Me.a_enu_estadoFormulario = samm_logica.enu_estadoFormulario.Busqueda Then
             s_limpiarControles()
+            If Me.a_dtt_tecnicos IsNot Nothing Then Me.a_dtt_tecnicos.Clear()
+            s_cargargrillatecnicos()
             s_mostrarControlesBusqueda()
             txt_documentoComentario.CssClass = "txt_formulario_bus"
             txt_documentoComentario_codigo.CssClass = "txt_formulario_bus"
@@ -341,7 +341,7 @@ Partial Class controles_seg_doc_documentoComentario
         txt_documentoComentario.Text = ""
         txt_documentoComentario_codigo.Text = ""
         txt_comentario.Texto = ""
-        rbl_recordar.SelectedValue = Nothing
+        rbl_recordar.ClearSelection()
         bus_documento.s_limpiar()
         fec_fecha_recordatorio.FechaSeleccionada = New Date
     End Sub
@@ -403,7 +403,7 @@ Partial Class controles_seg_doc_documentoComentario
                     End If
                 Else
                     If l_documentoComentario.a_bol_cerrada = True Then
-                        rbl_recordar.SelectedValue = "1"
+                        rbl_opcionRecordar.SelectedValue = "1"
                     End If
                 End If
 
@@ -892,6 +892,7 @@ Partial Class controles_seg_doc_documentoComentario
     'indica si el comentario existe
     Private Function f_int_comentarioExistente(ByVal p_dtt As DataTable, ByVal p_int_idUsuario As Integer) As Integer
         Dim m_int_id As Integer = 0
+        p_dtt = New DataView(p_dtt, "id_usuario=" & p_int_idUsuario, "", DataViewRowState.CurrentRows).ToTable
 
         If p_dtt.Rows.Count > 0 Then
             m_int_id = p_dtt.Rows(0)("id")
@@ -1329,7 +1330,6 @@ Partial Class controles_seg_doc_documentoComentario
 
                         m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
 
-                        m_doc_documentoComentarioNuevo.a_int_id_usuario = 0
 
                         If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
                             m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
@@ -1433,6 +1433,7 @@ Partial Class controles_seg_doc_documentoComentario
                                 If m_str_usuariosViejos <> "" Then
                                     If Integer.Parse(m_str_usuariosViejos) > 0 Then
 
+                                        If m_doc_documentoComentarioNuevo.a_int_id_usuario = 0 Then m_str_mensaje = m_doc_documentoComentarioNuevo.f_strActualizar(Nothing)
                                         m_int_idComentarioExistente = f_int_comentarioExistente(m_dtt_comentariosOtrosusuarios, m_str_usuariosViejos)
 
                                         If m_int_idComentarioExistente = 0 Then
@@ -1775,7 +1776,7 @@ Partial Class controles_seg_doc_documentoComentario
         Me.a_dtt_tecnicos.Columns.Add("id")
 
 
-        If a_dtt_tecnicos.Rows.Count = 0 Or p_bol_fecha Then
+        If (a_dtt_tecnicos.Rows.Count = 0 Or p_bol_fecha) And Me.a_enu_estadoFormulario <> samm_logica.enu_estadoFormulario.Busqueda Then
             Dim m_int_usuario As Integer
             m_dat_fecha = CDate(Now.ToString("dd/MM/yyyy 00:00"))
             m_str_id = IIf(Request.QueryString("d") <> Nothing, IIf(Request.QueryString("id") <> Nothing, "and [id_documento.ot]= " & CLng(Val(Request.QueryString("d"))) & "and id=" & CLng(Val(Request.QueryString("id"))), "and [id_documento.ot]= " & CLng(Val(Request.QueryString("d")))), "")
@@ -1806,6 +1807,7 @@ Partial Class controles_seg_doc_documentoComentario
             If Request.QueryString("id") <> Nothing Then
 
                 m_doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(CInt(Request.QueryString("id")), samm_web.web.f_int_usuarioActual)
+                If m_doc_documentoComentario.a_int_id_usuario = 0 Then m_doc_documentoComentario.a_int_id_usuario = CInt(f_dtt_comentariosOtrosusuarios(m_doc_documentoComentario.a_int_id).Compute("max(id_usuario)", ""))
 
                 If m_doc_documentoComentario.a_int_id_usuario > 0 Then
 

@@ -178,6 +178,24 @@ Public Class PruebasDocumentoComentario
         l_cli = f_cli_abierto("?id=" & l_int_id, "tecnico")
         Assert.Contains("window.close();", l_cli.a_str_html)
         Assert.Equal("", l_cli.f_str_valor("txt_documentoComentario"))
+        ' Para mí y recordatorio, el principal y su fila de usuario: abren como lo que son
+        ' (recordar|para mí|técnicos|fecha) y se guardan en la misma fila, con su tipo, usuario y fecha (o la nueva).
+        Dim l_dat_fecha As Date = Today.AddDays(3).AddHours(10).AddMinutes(30)
+        Dim l_int_mio As Integer = f_int_comentario(f_str_unico("editarMio"), "", True, True, 1, New Date(1900, 1, 1))
+        Dim l_int_recordar As Integer = f_int_comentario(f_str_unico("editarRecordar"), "", False, False, 4, l_dat_fecha)
+        For Each l_tup As (a_int_id As Integer, a_str_vista As String) In {(l_int_mio, "0|1|1|"), (l_int_mio + 1, "0|1|1|"), (l_int_recordar, "1|0|4|"), (l_int_recordar + 1, "1|0|4|")}
+            Dim l_doc As New doc_documentoComentario(l_tup.a_int_id, -1)
+            Dim l_dat_nueva As Date = If(l_doc.a_bol_cerrada, l_doc.a_dat_fechaRecordar_fh, l_doc.a_dat_fechaRecordar_fh.AddDays(1))
+            l_cli = f_cli_abierto("?id=" & l_tup.a_int_id)
+            Assert.Equal(l_tup.a_str_vista & If(l_doc.a_bol_cerrada, "", l_doc.a_dat_fechaRecordar_fh.ToString("dd/MM/yyyy")), String.Join("|", l_cli.f_str_valor("rbl_recordar"), l_cli.f_str_valor("rbl_opcionRecordar"), f_str_tecnicos(l_cli), l_cli.f_str_valor("txt_fecha")))
+            l_cli.s_poner("txt_documentoComentario", "ed-" & l_tup.a_int_id)
+            If Not l_doc.a_bol_cerrada Then l_cli.s_poner("txt_fecha", l_dat_nueva.ToString("dd/MM/yyyy"))
+            f_str_guardar(l_cli)
+            Assert.Contains("window.close();", l_cli.a_str_html)
+            Dim l_doc_guardado As New doc_documentoComentario(l_tup.a_int_id, -1)
+            Assert.Equal(("ed-" & l_tup.a_int_id, l_doc.a_int_id_usuario, l_doc.a_bol_recordar, l_doc.a_bol_cerrada, l_dat_nueva),
+                         (l_doc_guardado.a_str_documentoComentario, l_doc_guardado.a_int_id_usuario, l_doc_guardado.a_bol_recordar, l_doc_guardado.a_bol_cerrada, l_doc_guardado.a_dat_fechaRecordar_fh))
+        Next
     End Sub
 
     <Fact>
@@ -186,10 +204,11 @@ Public Class PruebasDocumentoComentario
         Dim l_str_otro As String = l_str_mio & "-otro"
         Dim l_dat_fecha As Date = Today.AddDays(5).AddHours(10).AddMinutes(30)
         f_int_comentario(l_str_mio, l_str_mio, True, True, 1, New Date(1900, 1, 1))
-        f_int_comentario(l_str_otro, "", False, False, 4, l_dat_fecha)
-        Dim l_cli As ClienteWeb = f_cli_abierto("?d=1")
+        ' Buscar desde un registro abierto vacía la elección de recordar y la grilla de técnicos.
+        Dim l_cli As ClienteWeb = f_cli_abierto("?id=" & f_int_comentario(l_str_otro, "", False, False, 4, l_dat_fecha))
         l_cli.f_str_pulsar("btn_buscar")
-        l_cli.f_str_postback("grd_tecnicos", "eliminar$1")
+        Assert.Equal("", f_str_tecnicos(l_cli) & l_cli.f_str_valor("rbl_recordar"))
+        Assert.Equal("", f_str_tecnicos(f_cli_abierto("?d=1", "consulta")))
         l_cli.s_poner("txt_documentoComentario", l_str_mio)
         Assert.Equal(f_str_ids(l_str_mio, l_str_otro), f_str_buscar(l_cli))
         l_cli.s_poner("txt_documentoComentario_codigo", l_str_mio)
