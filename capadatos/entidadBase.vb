@@ -149,17 +149,12 @@ Namespace samm_datos
             Try
                 Dim l_lst As List(Of PropertyInfo) = f_lst_propiedades().Where(Function(p) f_bol_esAuxiliar(p)).ToList()
                 If l_lst.Count = 0 Then Return ""
-                Dim l_dtt As DataTable = tablas.f_dtt_consultar("select * from " & f_str_vista() & " where id=@p0", a_int_id)
+                Dim l_dtt As DataTable = tablas.f_dtt_consultar("select * from view_" & m_str_tabla & " where id=@p0", a_int_id)
                 If l_dtt.Rows.Count > 0 Then s_leerFila(l_dtt.Rows(0), l_lst)
                 Return ""
             Catch ex As Exception
                 Return ex.Message
             End Try
-        End Function
-
-        ''' <summary>Vista de la que salen los textos auxiliares (view_&lt;tabla&gt;).</summary>
-        Protected Overridable Function f_str_vista() As String
-            Return "view_" & m_str_tabla
         End Function
 #End Region
 

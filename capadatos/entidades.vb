@@ -22,11 +22,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("cat_versionEquipo", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_cat_versionEquipo con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttcat_versionEquipos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("cat_versionEquipo", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -48,11 +43,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("cat_catalogo", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_cat_catalogo con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttcat_catalogos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("cat_catalogo", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -72,11 +62,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("cat_catalogo_otro", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_cat_catalogo_otro con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttcat_catalogo_otros(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("cat_catalogo_otro", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -126,11 +111,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("equ_falla", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_equ_falla con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttequ_fallas(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("equ_falla", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -153,11 +133,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("gas_gasto", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_gas_gasto con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttgas_gastos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("gas_gasto", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -178,11 +153,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("gas_tipoGasto", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_gas_tipoGasto con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttgas_tipoGastos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("gas_tipoGasto", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -211,11 +181,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("gas_detalleGasto", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_gas_detalleGasto con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttgas_detalleGastos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("gas_detalleGasto", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -243,11 +208,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("equ_pagoAlquiler", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_equ_pagoAlquiler con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttequ_pagoAlquileres(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("equ_pagoAlquiler", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -273,16 +233,11 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("doc_documento", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_doc_documento con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttdoc_documentos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("doc_documento", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
 #Region "doc_documento_gasto"
-    ''' <summary>Documento de gasto (tipo 11): la tabla doc_documento vista como view_doc_documento_gasto.</summary>
+    ''' <summary>Documento de gasto (tipo 11) de la tabla doc_documento.</summary>
     Public Class doc_documento_gasto
         Inherits entidadBase
 
@@ -303,15 +258,6 @@ Namespace samm_datos
         Public Sub New(p_lng_id As Long, p_int_usuario As Integer)
             MyBase.New("doc_documento", p_lng_id, p_int_usuario)
         End Sub
-
-        Protected Overrides Function f_str_vista() As String
-            Return "view_doc_documento_gasto"
-        End Function
-
-        ''' <summary>Lee view_doc_documento_gasto con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttdoc_documento_gastos(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("doc_documento_gasto", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -472,11 +418,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("ter_sucursal", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_ter_sucursal con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttter_sucursales(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("ter_sucursal", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 
@@ -520,11 +461,6 @@ Namespace samm_datos
         Public Sub New(p_int_id As Integer, p_int_usuario As Integer)
             MyBase.New("ter_tercero", p_int_id, p_int_usuario)
         End Sub
-
-        ''' <summary>Lee view_ter_tercero con el filtro, orden y campos dados ("" = todos); empresa "" = todas.</summary>
-        Public Shared Function f_dttter_terceros(p_str_filtro As String, p_str_orden As String, p_str_campos As String, p_str_empresa As String) As DataTable
-            Return tablas.f_dtt_vista("ter_tercero", p_str_filtro, p_str_orden, p_str_campos, p_str_empresa)
-        End Function
     End Class
 #End Region
 

@@ -186,10 +186,10 @@ Public Class PruebasReglas
         Dim l_str_filtro As String = "1=1 and [detalleGasto] like '%" & l_det.a_str_detalleGasto.Replace("'", "''") & "%'" &
             " and [fecha_ff] >= convert(smalldatetime, '15/03/2031',103) and [fecha_ff] <= convert(smalldatetime, '15/03/2031',103)" &
             " and id<>0and [valor] >= 12.5"
-        Assert.Equal(0, gas_detalleGasto.f_dttgas_detalleGastos(l_str_filtro, "", "", c_str_empresa).Rows.Count)
+        Assert.Equal(0, tablas.f_dtt_vista("gas_detalleGasto", l_str_filtro, "", "", c_str_empresa).Rows.Count)
         l_str_filtro = l_str_filtro.Replace("<= convert(smalldatetime, '15/03/2031',103)", "<= convert(smalldatetime, '16/03/2031',103)")
-        Dim l_dtt As DataTable = gas_detalleGasto.f_dttgas_detalleGastos(l_str_filtro, "", "detalleGasto+'-'+ cast(id as varchar(max)) as texto", c_str_empresa)
+        Dim l_dtt As DataTable = tablas.f_dtt_vista("gas_detalleGasto", l_str_filtro, "", "detalleGasto+'-'+ cast(id as varchar(max)) as texto", c_str_empresa)
         Assert.Equal(l_det.a_str_detalleGasto & "-" & l_det.a_int_id, l_dtt.Rows(0)("texto"))
-        Assert.Equal(0, gas_detalleGasto.f_dttgas_detalleGastos(l_str_filtro, "", "", "2").Rows.Count)
+        Assert.Equal(0, tablas.f_dtt_vista("gas_detalleGasto", l_str_filtro, "", "", "2").Rows.Count)
     End Sub
 End Class
