@@ -90,7 +90,7 @@ Namespace samm_datos
         End Sub
 
         ''' <summary>Convierte un valor leído de la base al tipo de la propiedad (nulo = valor inicial).</summary>
-        Private Shared Function f_obj_convertir(p_typ As Type, p_obj As Object) As Object
+        Public Shared Function f_obj_convertir(p_typ As Type, p_obj As Object) As Object
             Dim l_bol_nulo As Boolean = p_obj Is Nothing OrElse p_obj Is DBNull.Value
             Dim l_cul As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
             If p_typ Is GetType(String) Then

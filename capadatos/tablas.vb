@@ -12,6 +12,7 @@
 '   tablas.f_int_ejecutar(sql, tx, ParamArray valores) As Integer insert/update/delete; tx Nothing = conexión propia; filas afectadas
 '   tablas.f_obj_escalar(sql, tx, ParamArray valores) As Object   primer valor de la primera fila (Nothing si no hay filas)
 '   tablas.f_dtt_vista(tabla, filtro, orden, campos, empresa)     "select <campos|*> from view_<tabla> where (<filtro>) [and empresa=@empresa] [order by <orden>]"
+'   tablas.f_obj_empresa(empresa) As Object                       la empresa como valor de parámetro (entero si es numérica)
 '   Idae.f_str_fechaBD_hora(fecha) As String                      literal fecha-hora para SQL armado a mano
 ' Fechas como Date y booleanos como Boolean en los valores: el proveedor los guarda en su forma.
 Imports System.Data.Common
@@ -152,10 +153,16 @@ Namespace samm_datos
             Dim l_lst_valores As New List(Of Object)
             If Not String.IsNullOrWhiteSpace(p_str_empresa) Then
                 l_str_sql &= " and empresa=@p0"
-                If IsNumeric(p_str_empresa) Then l_lst_valores.Add(CInt(p_str_empresa)) Else l_lst_valores.Add(p_str_empresa)
+                l_lst_valores.Add(f_obj_empresa(p_str_empresa))
             End If
             If Not String.IsNullOrWhiteSpace(p_str_orden) Then l_str_sql &= " order by " & p_str_orden
             Return f_dtt_consultarEnTx(l_str_sql, Nothing, l_lst_valores.ToArray())
+        End Function
+
+        ''' <summary>La empresa como valor de parámetro (las columnas empresa son enteras).</summary>
+        Public Shared Function f_obj_empresa(ByVal p_str_empresa As String) As Object
+            If IsNumeric(p_str_empresa) Then Return CInt(p_str_empresa)
+            Return p_str_empresa
         End Function
 #End Region
 

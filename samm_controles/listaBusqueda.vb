@@ -32,7 +32,7 @@ Public Class listaBusqueda
             Return If(CStr(ViewState("a_str_valor")), "")
         End Get
         Set(ByVal value As String)
-            ViewState("a_str_valor") = f_str_normalizar(value)
+            ViewState("a_str_valor") = String.Join(",", samm_logica.Miscelanea.f_intV_crearLista(value).Where(Function(l_int) l_int > 0).Distinct())
         End Set
     End Property
 
@@ -110,22 +110,6 @@ Public Class listaBusqueda
     Public Sub s_atributo(ByVal p_str_nombre As String, ByVal p_str_valor As String)
         m_dic_atributos(p_str_nombre) = p_str_valor
     End Sub
-
-    ''' <summary>
-    ''' Ids enteros mayores que cero, sin repetir, separados por comas; lo demás se descarta.
-    ''' Por ejemplo "3, 0,x,3,5" da "3,5".
-    ''' </summary>
-    Public Shared Function f_str_normalizar(ByVal p_str_valor As String) As String
-        If p_str_valor Is Nothing Then Return ""
-        Dim l_lst_ids As New List(Of String)
-        For Each l_str_parte As String In p_str_valor.Split(","c)
-            Dim l_int_id As Integer
-            If Integer.TryParse(l_str_parte.Trim(), l_int_id) AndAlso l_int_id > 0 AndAlso Not l_lst_ids.Contains(l_int_id.ToString()) Then
-                l_lst_ids.Add(l_int_id.ToString())
-            End If
-        Next
-        Return String.Join(",", l_lst_ids)
-    End Function
 #End Region
 
 #Region "Ciclo de vida"
@@ -172,7 +156,7 @@ Public Class listaBusqueda
     Public Function LoadPostData(ByVal postDataKey As String, ByVal postCollection As NameValueCollection) As Boolean Implements IPostBackDataHandler.LoadPostData
         If Not a_bol_habilitado Then Return False
         Dim l_str_valores() As String = postCollection.GetValues(UniqueID)
-        Dim l_str_nuevo As String = If(l_str_valores Is Nothing, "", f_str_normalizar(String.Join(",", l_str_valores)))
+        Dim l_str_nuevo As String = If(l_str_valores Is Nothing, "", String.Join(",", l_str_valores))
         If Not a_bol_multiple AndAlso l_str_nuevo.Contains(",") Then l_str_nuevo = l_str_nuevo.Split(","c)(0)
         If l_str_nuevo = a_str_valor Then Return False
         a_str_valor = l_str_nuevo

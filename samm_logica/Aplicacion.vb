@@ -20,7 +20,7 @@ Public NotInheritable Class Aplicacion
     Public Shared Function f_bol_registroEditable(ByVal p_str_uid As String, ByVal p_str_tabla As String) As Boolean
         Dim l_obj As Object = tablas.f_obj_escalar("select count(*) from gen_registroNoEditable where active=1 and tabla=@p0 and uid_registro=@p1",
                                                    Nothing, p_str_tabla, If(p_str_uid, ""))
-        Return f_int_valor(l_obj) = 0
+        Return CInt(entidadBase.f_obj_convertir(GetType(Integer), l_obj)) = 0
     End Function
 
     ''' <summary>
@@ -28,7 +28,7 @@ Public NotInheritable Class Aplicacion
     ''' </summary>
     Public Shared Function f_str_parametroGeneral(ByVal p_str_nombre As String, ByVal p_str_seccion As String, ByVal p_str_empresa As String) As String
         Dim l_obj As Object = tablas.f_obj_escalar("select valor from gen_config where active=1 and nombre=@p0 and seccion=@p1 and empresa=@p2",
-                                                   Nothing, p_str_nombre, p_str_seccion, f_obj_empresa(p_str_empresa))
+                                                   Nothing, p_str_nombre, p_str_seccion, tablas.f_obj_empresa(p_str_empresa))
         If l_obj Is Nothing Then Return ""
         Return Convert.ToString(l_obj, Globalization.CultureInfo.InvariantCulture)
     End Function
@@ -110,7 +110,7 @@ Public NotInheritable Class Aplicacion
                     Case "uid"
                         l_obj_valor = Guid.NewGuid().ToString()
                     Case "empresa"
-                        l_obj_valor = f_obj_empresa(p_str_empresa)
+                        l_obj_valor = tablas.f_obj_empresa(p_str_empresa)
                     Case "licencia"
                         l_obj_valor = p_str_licencia
                     Case "id_usuario_creo"

@@ -23,7 +23,7 @@ Public NotInheritable Class Catalogo
                                                             p_obj_version.a_int_id_catalogo_equipo, p_obj_version.a_int_id, p_obj_version.a_int_empresa)
             If l_dtt.Rows.Count = 0 Then Return ""
 
-            Return Aplicacion.f_str_duplicarRegistroEnIntermedias("cat_versionEquipo", f_int_valor(l_dtt.Rows(0)("id")), p_obj_version.a_int_id,
+            Return Aplicacion.f_str_duplicarRegistroEnIntermedias("cat_versionEquipo", CInt(entidadBase.f_obj_convertir(GetType(Integer), l_dtt.Rows(0)("id"))), p_obj_version.a_int_id,
                                                                   p_int_usuario, p_str_empresa, p_str_licencia)
         Catch ex As Exception
             Return ex.Message

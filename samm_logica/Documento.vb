@@ -16,9 +16,9 @@ Public NotInheritable Class Documento
     ''' <summary>Si el comentario p_int_idComentario de la empresa lo creó el usuario p_int_usuario (id_usuario_creo).</summary>
     Public Shared Function f_bol_creadoporusuarioActual(ByVal p_int_idComentario As Integer, ByVal p_int_usuario As Integer, ByVal p_str_empresa As String) As Boolean
         Dim l_obj As Object = tablas.f_obj_escalar("select id_usuario_creo from doc_documentoComentario where id=@p0 and empresa=@p1",
-                                                   Nothing, p_int_idComentario, f_obj_empresa(p_str_empresa))
+                                                   Nothing, p_int_idComentario, tablas.f_obj_empresa(p_str_empresa))
         If l_obj Is Nothing Then Return False
-        Return f_int_valor(l_obj) = p_int_usuario
+        Return CInt(entidadBase.f_obj_convertir(GetType(Integer), l_obj)) = p_int_usuario
     End Function
 
 End Class

@@ -20,8 +20,8 @@ Public NotInheritable Class Equipo
         Dim l_hs_vistos As New HashSet(Of Integer)
         Dim l_int_actual As Integer = p_int_idPadre
         While l_int_actual > 0 AndAlso l_hs_vistos.Add(l_int_actual)
-            Dim l_obj As Object = tablas.f_obj_escalar("select id_falla from equ_falla where id=@p0 and empresa=@p1", Nothing, l_int_actual, f_obj_empresa(p_str_empresa))
-            l_int_actual = f_int_valor(l_obj)
+            Dim l_obj As Object = tablas.f_obj_escalar("select id_falla from equ_falla where id=@p0 and empresa=@p1", Nothing, l_int_actual, tablas.f_obj_empresa(p_str_empresa))
+            l_int_actual = CInt(entidadBase.f_obj_convertir(GetType(Integer), l_obj))
             If l_int_actual = p_int_idRegistro AndAlso l_int_actual > 0 Then Return False
         End While
         Return True

@@ -18,15 +18,15 @@ Public Class Gasto
         Try
             Using l_cnn As DbConnection = tablas.f_cnn_abrir()
                 Using l_tx As DbTransaction = l_cnn.BeginTransaction()
-                    Dim l_dbl_valor As Double = f_dbl_valor(tablas.f_obj_escalar("select valor from gas_detalleGasto where id=@p0", l_tx, p_int_idDetalleGasto))
+                    Dim l_dbl_valor As Double = CDbl(entidadBase.f_obj_convertir(GetType(Double), tablas.f_obj_escalar("select valor from gas_detalleGasto where id=@p0", l_tx, p_int_idDetalleGasto)))
                     Dim l_dtt As DataTable = tablas.f_dtt_consultarEnTx("select id, id_documento_ot from gas_documento_ot_detalleGasto where active=1 and id_detallegasto=@p0 order by id",
                                                                         l_tx, p_int_idDetalleGasto)
                     If l_dtt.Rows.Count > 0 Then
                         Dim l_dbl_parte As Double = l_dbl_valor / l_dtt.Rows.Count
                         For Each l_dtr As DataRow In l_dtt.Rows
-                            If p_int_idOt <> 0 AndAlso f_int_valor(l_dtr("id_documento_ot")) <> p_int_idOt Then Continue For
+                            If p_int_idOt <> 0 AndAlso CInt(entidadBase.f_obj_convertir(GetType(Integer), l_dtr("id_documento_ot"))) <> p_int_idOt Then Continue For
                             tablas.f_int_ejecutar("update gas_documento_ot_detalleGasto set valor=@p0, id_usuario_modifico=@p1, fechaModificacion=@p2 where id=@p3",
-                                                  l_tx, l_dbl_parte, p_int_usuario, Now, f_int_valor(l_dtr("id")))
+                                                  l_tx, l_dbl_parte, p_int_usuario, Now, CInt(entidadBase.f_obj_convertir(GetType(Integer), l_dtr("id"))))
                         Next
                     End If
                     l_tx.Commit()

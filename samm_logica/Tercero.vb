@@ -23,7 +23,7 @@ Public Class Tercero
                                               ByVal p_bol_incluirInactivos As Boolean) As String
         Dim l_str_sql As String = "select tercero from ter_tercero where tercero_nit=@p0 and id<>@p1 and empresa=@p2"
         If Not p_bol_incluirInactivos Then l_str_sql &= " and active=1"
-        Dim l_dtt As DataTable = tablas.f_dtt_consultar(l_str_sql & " order by id", p_str_nit, p_int_idTercero, f_obj_empresa(p_str_empresa))
+        Dim l_dtt As DataTable = tablas.f_dtt_consultar(l_str_sql & " order by id", p_str_nit, p_int_idTercero, tablas.f_obj_empresa(p_str_empresa))
         If l_dtt.Rows.Count = 0 Then Return ""
         Return Convert.ToString(l_dtt.Rows(0)("tercero"))
     End Function
@@ -83,7 +83,7 @@ Public Class Tercero
     Public Shared Function f_str_crearDocumento(ByVal p_obj_tercero As ter_tercero, ByVal p_int_idSubtipo As Integer, ByVal p_int_usuario As Integer,
                                                 ByVal p_str_licencia As String, ByVal p_str_empresa As String) As Integer
         Try
-            Dim l_obj_empresa As Object = f_obj_empresa(p_str_empresa)
+            Dim l_obj_empresa As Object = tablas.f_obj_empresa(p_str_empresa)
             Dim l_obj_estado As Object = tablas.f_obj_escalar("select id from doc_estadoTipoDocumento where active=1 and id_tipoDocumento=@p0 and estadoTipoDocumento_codigo=@p1 and empresa=@p2 order by id",
                                                               Nothing, m_int_tipoCotizacion, m_str_estadoBorrador, l_obj_empresa)
             If l_obj_estado Is Nothing Then Return 0
@@ -92,7 +92,7 @@ Public Class Tercero
             Dim l_doc_documento As New doc_documento(p_int_usuario)
             l_doc_documento.a_int_id_tipodocumento = m_int_tipoCotizacion
             l_doc_documento.a_int_id_subtipoDocumento = p_int_idSubtipo
-            l_doc_documento.a_int_id_estadoTipoDocumento = f_int_valor(l_obj_estado)
+            l_doc_documento.a_int_id_estadoTipoDocumento = CInt(entidadBase.f_obj_convertir(GetType(Integer), l_obj_estado))
             l_doc_documento.a_int_id_tercero_cliente = p_obj_tercero.a_int_id
             l_doc_documento.a_str_documento_numero = f_str_siguienteNumero(m_int_tipoCotizacion, l_obj_empresa)
             l_doc_documento.a_dat_fecha_fh = l_dat_ahora

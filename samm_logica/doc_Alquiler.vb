@@ -35,21 +35,21 @@ Public NotInheritable Class doc_Alquiler
                     ' Pagos pendientes: sin fecha de factura
                     Dim l_lst_pendientes As New List(Of DataRow)
                     For Each l_dtr As DataRow In l_dtt.Rows
-                        If f_dat_valor(l_dtr("fecha_factura_ff")).Date = m_dat_sinFecha Then l_lst_pendientes.Add(l_dtr)
+                        If CDate(entidadBase.f_obj_convertir(GetType(Date), l_dtr("fecha_factura_ff"))).Date = entidadBase.m_dat_sinFecha Then l_lst_pendientes.Add(l_dtr)
                     Next
                     If l_lst_pendientes.Count = 0 Then Return m_str_sinPagosPendientes
 
                     Dim l_dbl_parte As Double = l_dbl_diferencia / l_lst_pendientes.Count
                     Dim l_lst_nuevos As New List(Of Double)
                     For Each l_dtr As DataRow In l_lst_pendientes
-                        Dim l_dbl_nuevo As Double = Math.Round(f_dbl_valor(l_dtr("valorPorCobrar")) - l_dbl_parte, 10)
+                        Dim l_dbl_nuevo As Double = Math.Round(CDbl(entidadBase.f_obj_convertir(GetType(Double), l_dtr("valorPorCobrar"))) - l_dbl_parte, 10)
                         If l_dbl_nuevo < 0 Then Return m_str_pagoNegativo
                         l_lst_nuevos.Add(l_dbl_nuevo)
                     Next
 
                     For l_int_i As Integer = 0 To l_lst_pendientes.Count - 1
                         tablas.f_int_ejecutar("update equ_pagoAlquiler set valorPorCobrar=@p0, id_usuario_modifico=@p1, fechaModificacion=@p2 where id=@p3",
-                                              l_tx, l_lst_nuevos(l_int_i), p_int_usuario, Now, f_int_valor(l_lst_pendientes(l_int_i)("id")))
+                                              l_tx, l_lst_nuevos(l_int_i), p_int_usuario, Now, CInt(entidadBase.f_obj_convertir(GetType(Integer), l_lst_pendientes(l_int_i)("id"))))
                     Next
                     l_tx.Commit()
                 End Using
