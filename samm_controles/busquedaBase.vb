@@ -1,5 +1,3 @@
-Imports System.Data.Common
-
 ''' <summary>
 ''' Lo común de las búsquedas: un cuadro de texto que acota una lista con las filas activas de
 ''' view_&lt;a_str_tabla&gt; de la empresa actual (más a_str_filtros), mostrando a_str_campo; un
@@ -163,8 +161,7 @@ Public MustInherit Class busquedaBase
 
     ''' <summary>
     ''' Las filas de la tabla: activas, de la empresa actual y que cumplen a_str_filtros, más las
-    ''' ya elegidas (para que se vean aunque el filtro no las incluya). Si el filtro no es SQL
-    ''' válido se lista sin él.
+    ''' ya elegidas (para que se vean aunque el filtro no las incluya).
     ''' </summary>
     Private Sub s_leerFilas()
         Dim l_str_tabla As String = a_str_tabla
@@ -178,36 +175,18 @@ Public MustInherit Class busquedaBase
 
         Dim l_str_campo As String = a_str_campo
         If Regex.IsMatch(l_str_campo, "^\w+$") Then l_str_campo = "[" & l_str_campo & "]"
-        Dim l_str_empresa As String = samm_web.web.f_str_empresaActual(l_str_tabla)
-
-        Dim l_dtt_filas As DataTable = Nothing
-        For Each l_str_filtro As String In New String() {a_str_filtros, ""}
-            Dim l_str_condicion As String = "active=1" & If(l_str_filtro.Trim() <> "", " and (" & l_str_filtro & ")", "")
-            If l_str_valor <> "" Then l_str_condicion = "(" & l_str_condicion & ") or id in (" & l_str_valor & ")"
-            Dim l_str_sql As String = "select id, " & l_str_campo & " as texto from view_" & l_str_tabla & " where (" & l_str_condicion & ")"
-            Dim l_lst_valores As New List(Of Object)
-            If l_str_empresa <> "" Then
-                l_str_sql &= " and empresa=@p0"
-                l_lst_valores.Add(If(IsNumeric(l_str_empresa), CObj(CInt(l_str_empresa)), l_str_empresa))
-            End If
-            l_str_sql &= " order by texto"
-            Try
-                l_dtt_filas = capadatos.samm_datos.tablas.f_dtt_consultar(l_str_sql, l_lst_valores.ToArray())
-                Exit For
-            Catch ex As DbException
-                l_dtt_filas = Nothing
-            End Try
-        Next
+        Dim l_str_condicion As String = "active=1" & If(a_str_filtros.Trim() <> "", " and (" & a_str_filtros & ")", "")
+        If l_str_valor <> "" Then l_str_condicion = "(" & l_str_condicion & ") or id in (" & l_str_valor & ")"
+        Dim l_dtt_filas As DataTable = capadatos.samm_datos.tablas.f_dtt_vista(l_str_tabla, l_str_condicion, "texto", "id, " & l_str_campo & " as texto",
+                                                                               samm_web.web.f_str_empresaActual(l_str_tabla))
 
         Dim l_lst_ids As New List(Of String)
         Dim l_lst_textos As New List(Of String)
-        If l_dtt_filas IsNot Nothing Then
-            For Each l_dtr As DataRow In l_dtt_filas.Rows
-                If IsDBNull(l_dtr("id")) Then Continue For
-                l_lst_ids.Add(CStr(l_dtr("id")))
-                l_lst_textos.Add(If(IsDBNull(l_dtr("texto")), "", CStr(l_dtr("texto"))))
-            Next
-        End If
+        For Each l_dtr As DataRow In l_dtt_filas.Rows
+            If IsDBNull(l_dtr("id")) Then Continue For
+            l_lst_ids.Add(CStr(l_dtr("id")))
+            l_lst_textos.Add(If(IsDBNull(l_dtr("texto")), "", CStr(l_dtr("texto"))))
+        Next
         lst_listado.s_asignarFilas(l_lst_ids.ToArray(), l_lst_textos.ToArray())
     End Sub
 

@@ -121,11 +121,11 @@ Partial Class controles_seg_cat_versionEquipo
             txt_versionEquipo_codigo.Text = ldc_catalogo.a_str_versionEquipo_codigo
             If m_bol_registroEditable Then
                 ' A "ce" value that is not an integer is dropped, so only digits reach the filter.
-                ' For example, ce=12 gives "id=12", while ce=abc gives "id=".
+                ' For example, ce=12 gives "id=12", while ce=abc or no ce gives no filter.
                 Dim lstr_ce As String = Me.Request.QueryString("ce")
                 Dim lint_ce As Integer
                 If Not Integer.TryParse(lstr_ce, lint_ce) Then lstr_ce = ""
-                CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).a_str_filtros = "id=" & lstr_ce
+                CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).a_str_filtros = If(lstr_ce = "", "", "id=" & lstr_ce)
                 bus_catalogo_equipo.ValorSeleccionado = ldc_catalogo.a_int_id_catalogo_equipo
                 bus_catalogo_equipo.a_str_texto = ""
             Else
