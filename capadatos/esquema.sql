@@ -1,19 +1,6 @@
 -- Esquema de samm: tablas y vistas view_<tabla>. SQL comun que SQLite ejecuta (lo usa el sustituto de SQL Server en stubs/SqlServerSqlite).
 -- Convenciones: fechas TEXT 'yyyy-MM-dd HH:mm:ss', booleanos INTEGER 0/1, decimales REAL.
 
-CREATE TABLE gen_empresa (
-  id INTEGER PRIMARY KEY AUTOINCREMENT,
-  uid TEXT,
-  active INTEGER DEFAULT 1,
-  empresa INTEGER,
-  licencia TEXT,
-  id_usuario_creo INTEGER,
-  fechaCreacion TEXT,
-  id_usuario_modifico INTEGER,
-  fechaModificacion TEXT,
-  empresa_nombre TEXT
-);
-
 CREATE TABLE gen_config (
   id INTEGER PRIMARY KEY AUTOINCREMENT,
   uid TEXT,
@@ -82,19 +69,6 @@ CREATE TABLE seg_cargo (
   id_usuario_modifico INTEGER,
   fechaModificacion TEXT,
   cargo TEXT
-);
-
-CREATE TABLE seg_rol (
-  id INTEGER PRIMARY KEY AUTOINCREMENT,
-  uid TEXT,
-  active INTEGER DEFAULT 1,
-  empresa INTEGER,
-  licencia TEXT,
-  id_usuario_creo INTEGER,
-  fechaCreacion TEXT,
-  id_usuario_modifico INTEGER,
-  fechaModificacion TEXT,
-  rol TEXT
 );
 
 CREATE TABLE seg_usuario (
@@ -309,19 +283,6 @@ CREATE TABLE ter_contacto_sucursal (
   id_sucursal INTEGER
 );
 
-CREATE TABLE doc_tipoDocumento (
-  id INTEGER PRIMARY KEY AUTOINCREMENT,
-  uid TEXT,
-  active INTEGER DEFAULT 1,
-  empresa INTEGER,
-  licencia TEXT,
-  id_usuario_creo INTEGER,
-  fechaCreacion TEXT,
-  id_usuario_modifico INTEGER,
-  fechaModificacion TEXT,
-  tipoDocumento TEXT
-);
-
 CREATE TABLE doc_subtipoDocumento (
   id INTEGER PRIMARY KEY AUTOINCREMENT,
   uid TEXT,
@@ -429,19 +390,6 @@ CREATE TABLE ort_programacion (
   id_documento_ot INTEGER
 );
 
-CREATE TABLE cat_tipoCatalogo (
-  id INTEGER PRIMARY KEY AUTOINCREMENT,
-  uid TEXT,
-  active INTEGER DEFAULT 1,
-  empresa INTEGER,
-  licencia TEXT,
-  id_usuario_creo INTEGER,
-  fechaCreacion TEXT,
-  id_usuario_modifico INTEGER,
-  fechaModificacion TEXT,
-  tipoCatalogo TEXT
-);
-
 CREATE TABLE cat_catalogo (
   id INTEGER PRIMARY KEY AUTOINCREMENT,
   uid TEXT,
@@ -468,19 +416,6 @@ CREATE TABLE cat_catalogo_otro (
   id_usuario_modifico INTEGER,
   fechaModificacion TEXT,
   costo REAL DEFAULT 0
-);
-
-CREATE TABLE cat_bodega (
-  id INTEGER PRIMARY KEY AUTOINCREMENT,
-  uid TEXT,
-  active INTEGER DEFAULT 1,
-  empresa INTEGER,
-  licencia TEXT,
-  id_usuario_creo INTEGER,
-  fechaCreacion TEXT,
-  id_usuario_modifico INTEGER,
-  fechaModificacion TEXT,
-  bodega TEXT
 );
 
 CREATE TABLE cat_catalogo_bodega (
@@ -526,19 +461,6 @@ CREATE TABLE cat_versionEquipo_detalle (
   id_versionEquipo INTEGER,
   id_catalogo INTEGER,
   cantidad REAL DEFAULT 0
-);
-
-CREATE TABLE equ_tipoFalla (
-  id INTEGER PRIMARY KEY AUTOINCREMENT,
-  uid TEXT,
-  active INTEGER DEFAULT 1,
-  empresa INTEGER,
-  licencia TEXT,
-  id_usuario_creo INTEGER,
-  fechaCreacion TEXT,
-  id_usuario_modifico INTEGER,
-  fechaModificacion TEXT,
-  tipoFalla TEXT
 );
 
 CREATE TABLE equ_falla (
@@ -645,21 +567,11 @@ CREATE TABLE equ_pagoAlquiler (
 
 -- ===================== Vistas: todas las columnas de la tabla + columnas unidas o con alias =====================
 
-CREATE VIEW view_gen_empresa AS SELECT t.*, t.empresa_nombre AS empresa_aux FROM gen_empresa t;
-CREATE VIEW view_gen_config AS SELECT t.* FROM gen_config t;
-CREATE VIEW view_gen_registroNoEditable AS SELECT t.* FROM gen_registroNoEditable t;
 CREATE VIEW view_gen_zona AS SELECT t.* FROM gen_zona t;
-CREATE VIEW view_seg_perfil AS SELECT t.* FROM seg_perfil t;
-CREATE VIEW view_seg_cargo AS SELECT t.* FROM seg_cargo t;
-CREATE VIEW view_seg_rol AS SELECT t.* FROM seg_rol t;
 CREATE VIEW view_seg_usuario AS
-  SELECT t.*, p.paraCliente AS seg_perfil_paraCliente, p.paraProveedor AS seg_perfil_paraProveedor,
-         p.perfil AS perfil_aux, r.rol AS rol_aux, c.cargo AS cargo_aux
+  SELECT t.*, p.paraCliente AS seg_perfil_paraCliente, p.paraProveedor AS seg_perfil_paraProveedor
   FROM seg_usuario t
-  LEFT JOIN seg_perfil p ON p.id = t.id_perfil
-  LEFT JOIN seg_rol r ON r.id = t.id_rol
-  LEFT JOIN seg_cargo c ON c.id = t.id_cargo;
-CREATE VIEW view_seg_permiso AS SELECT t.*, r.rol AS rol_aux FROM seg_permiso t LEFT JOIN seg_rol r ON r.id = t.id_rol;
+  LEFT JOIN seg_perfil p ON p.id = t.id_perfil;
 CREATE VIEW view_ter_estadoTercero AS SELECT t.* FROM ter_estadoTercero t;
 CREATE VIEW view_ter_naturalezaTercero AS SELECT t.* FROM ter_naturalezaTercero t;
 CREATE VIEW view_ter_sector AS SELECT t.* FROM ter_sector t;
@@ -670,47 +582,17 @@ CREATE VIEW view_ter_tercero AS
   LEFT JOIN gen_zona z ON z.id = t.id_zona
   LEFT JOIN ter_estadoTercero e ON e.id = t.id_estadoTercero
   LEFT JOIN ter_naturalezaTercero n ON n.id = t.id_naturalezaTercero;
-CREATE VIEW view_ter_tercero_sector AS
-  SELECT t.*, te.tercero AS tercero_aux, s.sector AS sector_aux
-  FROM ter_tercero_sector t
-  LEFT JOIN ter_tercero te ON te.id = t.id_tercero
-  LEFT JOIN ter_sector s ON s.id = t.id_sector;
-CREATE VIEW view_ter_tercero_listaprecio AS
-  SELECT t.*, te.tercero AS tercero_aux, l.listaprecio AS listaprecio_aux
-  FROM ter_tercero_listaprecio t
-  LEFT JOIN ter_tercero te ON te.id = t.id_tercero
-  LEFT JOIN cat_listaprecio l ON l.id = t.id_listaprecio;
+CREATE VIEW view_ter_tercero_sector AS SELECT t.* FROM ter_tercero_sector t;
+CREATE VIEW view_ter_tercero_listaprecio AS SELECT t.* FROM ter_tercero_listaprecio t;
 CREATE VIEW view_ter_contacto AS
-  SELECT t.*, u.usuario AS seg_usuario_usuario, u.nombre AS seg_usuario_nombre, te.tercero AS tercero_aux
+  SELECT t.*, u.usuario AS seg_usuario_usuario, u.nombre AS seg_usuario_nombre
   FROM ter_contacto t
-  LEFT JOIN seg_usuario u ON u.id = t.id_usuario
-  LEFT JOIN ter_tercero te ON te.id = t.id_tercero;
-CREATE VIEW view_ter_sucursal AS
-  SELECT t.*, te.tercero AS tercero_aux, z.zona AS zona_aux, e.estadoTercero AS estadoTercero_aux, l.listaprecio AS listaprecio_aux
-  FROM ter_sucursal t
-  LEFT JOIN ter_tercero te ON te.id = t.id_tercero
-  LEFT JOIN gen_zona z ON z.id = t.id_zona
-  LEFT JOIN ter_estadoTercero e ON e.id = t.id_estadoTercero
-  LEFT JOIN cat_listaprecio l ON l.id = t.id_listaprecio;
-CREATE VIEW view_ter_contacto_sucursal AS
-  SELECT t.*, c.contacto AS contacto_aux, s.sucursal AS sucursal_aux
-  FROM ter_contacto_sucursal t
-  LEFT JOIN ter_contacto c ON c.id = t.id_contacto
-  LEFT JOIN ter_sucursal s ON s.id = t.id_sucursal;
-CREATE VIEW view_doc_tipoDocumento AS SELECT t.* FROM doc_tipoDocumento t;
-CREATE VIEW view_doc_subtipoDocumento AS
-  SELECT t.*, d.tipoDocumento AS tipoDocumento_aux FROM doc_subtipoDocumento t LEFT JOIN doc_tipoDocumento d ON d.id = t.id_tipoDocumento;
-CREATE VIEW view_doc_estadoTipoDocumento AS
-  SELECT t.*, d.tipoDocumento AS tipoDocumento_aux FROM doc_estadoTipoDocumento t LEFT JOIN doc_tipoDocumento d ON d.id = t.id_tipoDocumento;
-CREATE VIEW view_doc_flujoDocumento AS SELECT t.* FROM doc_flujoDocumento t;
+  LEFT JOIN seg_usuario u ON u.id = t.id_usuario;
+CREATE VIEW view_ter_contacto_sucursal AS SELECT t.* FROM ter_contacto_sucursal t;
+CREATE VIEW view_doc_subtipoDocumento AS SELECT t.* FROM doc_subtipoDocumento t;
 CREATE VIEW view_doc_documento AS
-  SELECT t.*, t.documento_numero AS documento_aux, te.tercero AS tercero_cliente_aux,
-         d.tipoDocumento AS tipoDocumento_aux, s.subtipoDocumento AS subtipoDocumento_aux,
-         e.estadoTipoDocumento AS estadoTipoDocumento_aux, e.estadoTipoDocumento_codigo AS estadoTipoDocumento_codigo
+  SELECT t.*, e.estadoTipoDocumento_codigo AS estadoTipoDocumento_codigo
   FROM doc_documento t
-  LEFT JOIN ter_tercero te ON te.id = t.id_tercero_cliente
-  LEFT JOIN doc_tipoDocumento d ON d.id = t.id_tipodocumento
-  LEFT JOIN doc_subtipoDocumento s ON s.id = t.id_subtipoDocumento
   LEFT JOIN doc_estadoTipoDocumento e ON e.id = t.id_estadoTipoDocumento;
 CREATE VIEW view_doc_documento_gasto AS SELECT v.* FROM view_doc_documento v WHERE v.id_tipodocumento = 11;
 CREATE VIEW view_doc_documento_ot AS
@@ -718,59 +600,28 @@ CREATE VIEW view_doc_documento_ot AS
   FROM view_doc_documento v WHERE v.id_tipodocumento = 5;
 CREATE VIEW view_doc_documento_alquiler AS SELECT v.* FROM view_doc_documento v WHERE v.id_tipodocumento = 7;
 CREATE VIEW view_doc_documentoComentario AS
-  SELECT t.*, uc.nombre AS seg_usuario_creo_nombre, d.fecha_fh AS doc_documento_fecha_fh, d.documento_numero AS documento_aux,
-         c.contacto AS contacto_aux, u.nombre AS usuario_aux
+  SELECT t.*, uc.nombre AS seg_usuario_creo_nombre, d.fecha_fh AS doc_documento_fecha_fh, d.documento_numero AS documento_aux
   FROM doc_documentoComentario t
   LEFT JOIN seg_usuario uc ON uc.id = t.id_usuario_creo
-  LEFT JOIN doc_documento d ON d.id = t.id_documento
-  LEFT JOIN ter_contacto c ON c.id = t.id_contacto
-  LEFT JOIN seg_usuario u ON u.id = t.id_usuario;
+  LEFT JOIN doc_documento d ON d.id = t.id_documento;
 CREATE VIEW view_ort_programacion AS
-  SELECT t.*, t.id_documento_ot AS [id_documento.ot], u.nombre AS seg_usuario_nombre, u.usuario AS seg_usuario_usuario,
-         d.documento_numero AS documento_ot_aux
+  SELECT t.*, t.id_documento_ot AS [id_documento.ot], u.nombre AS seg_usuario_nombre, u.usuario AS seg_usuario_usuario
   FROM ort_programacion t
-  LEFT JOIN seg_usuario u ON u.id = t.id_usuario
-  LEFT JOIN doc_documento d ON d.id = t.id_documento_ot;
-CREATE VIEW view_cat_tipoCatalogo AS SELECT t.* FROM cat_tipoCatalogo t;
-CREATE VIEW view_cat_catalogo AS
-  SELECT t.*, tc.tipoCatalogo AS tipoCatalogo_aux FROM cat_catalogo t LEFT JOIN cat_tipoCatalogo tc ON tc.id = t.id_tipoCatalogo;
-CREATE VIEW view_cat_catalogo_otro AS
-  SELECT t.*, c.catalogo AS catalogo_aux FROM cat_catalogo_otro t LEFT JOIN cat_catalogo c ON c.id = t.id;
-CREATE VIEW view_cat_bodega AS SELECT t.* FROM cat_bodega t;
-CREATE VIEW view_cat_catalogo_bodega AS
-  SELECT t.*, c.catalogo AS catalogo_aux, b.bodega AS bodega_aux
-  FROM cat_catalogo_bodega t
-  LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo
-  LEFT JOIN cat_bodega b ON b.id = t.id_bodega;
+  LEFT JOIN seg_usuario u ON u.id = t.id_usuario;
+CREATE VIEW view_cat_catalogo AS SELECT t.* FROM cat_catalogo t;
+CREATE VIEW view_cat_catalogo_bodega AS SELECT t.* FROM cat_catalogo_bodega t;
 CREATE VIEW view_cat_versionEquipo AS
   SELECT t.*, t.id_catalogo_equipo AS [id_catalogo.equipo], c.catalogo AS catalogo_equipo_aux
   FROM cat_versionEquipo t LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo_equipo;
-CREATE VIEW view_cat_versionEquipo_detalle AS
-  SELECT t.*, v.versionEquipo AS versionEquipo_aux, c.catalogo AS catalogo_aux
-  FROM cat_versionEquipo_detalle t
-  LEFT JOIN cat_versionEquipo v ON v.id = t.id_versionEquipo
-  LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo;
-CREATE VIEW view_equ_tipoFalla AS SELECT t.* FROM equ_tipoFalla t;
-CREATE VIEW view_equ_falla AS
-  SELECT t.*, p.falla AS falla_aux, tf.tipoFalla AS tipoFalla_aux
-  FROM equ_falla t
-  LEFT JOIN equ_falla p ON p.id = t.id_falla
-  LEFT JOIN equ_tipoFalla tf ON tf.id = t.id_tipoFalla;
-CREATE VIEW view_gas_tipoGasto AS SELECT t.* FROM gas_tipoGasto t;
-CREATE VIEW view_gas_gasto AS
-  SELECT t.*, tg.tipoGasto AS tipoGasto_aux, tg.tipoGasto_codigo AS tipoGasto_codigo
-  FROM gas_gasto t LEFT JOIN gas_tipoGasto tg ON tg.id = t.id_tipogasto;
+CREATE VIEW view_equ_falla AS SELECT t.* FROM equ_falla t;
+CREATE VIEW view_gas_gasto AS SELECT t.* FROM gas_gasto t;
 CREATE VIEW view_gas_detalleGasto AS
-  SELECT t.*, g.gasto AS gasto_aux, c.catalogo AS catalogo_aux, d.documento_numero AS documento_gasto_aux
+  SELECT t.*, g.gasto AS gasto_aux, c.catalogo AS catalogo_aux
   FROM gas_detalleGasto t
   LEFT JOIN gas_gasto g ON g.id = t.id_gasto
-  LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo
-  LEFT JOIN doc_documento d ON d.id = t.id_documento_gasto;
+  LEFT JOIN cat_catalogo c ON c.id = t.id_catalogo;
 CREATE VIEW view_gas_documento_ot_detalleGasto AS
-  SELECT t.*, t.id_documento_ot AS [id_documento.ot], d.documento_numero AS documento_ot_aux, dg.detalleGasto AS detallegasto_aux
-  FROM gas_documento_ot_detalleGasto t
-  LEFT JOIN doc_documento d ON d.id = t.id_documento_ot
-  LEFT JOIN gas_detalleGasto dg ON dg.id = t.id_detallegasto;
+  SELECT t.*, t.id_documento_ot AS [id_documento.ot] FROM gas_documento_ot_detalleGasto t;
 CREATE VIEW view_equ_pagoAlquiler AS
   SELECT t.*, t.id_documento_alquiler AS id_alquiler, d.documento_numero AS documento_alquiler_aux
   FROM equ_pagoAlquiler t LEFT JOIN doc_documento d ON d.id = t.id_documento_alquiler;

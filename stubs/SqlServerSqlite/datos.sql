@@ -1,15 +1,9 @@
 -- Stand-in for SQL Server: sample rows for the SQLite stand-in database (run once after capadatos/esquema.sql).
 -- Datos de ejemplo: empresa 1, usuarios, permisos, listas, documentos, pagos, catálogo y gastos.
 
-INSERT INTO gen_empresa (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, empresa_nombre) VALUES (1, 'bd249027-9994-5679-9576-054df6978c9a', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Empresa Demo S.A.S.');
-
 INSERT INTO gen_config (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, nombre, seccion, valor) VALUES (1, '3d53676e-3b81-59b4-8e1e-5c5a39d9f986', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'general_ValidarNit', 'general', '');
 INSERT INTO gen_config (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, nombre, seccion, valor) VALUES (2, 'e410299b-139a-56dc-b9a5-5c41122ff3dc', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'CotClientesAsociados', 'documentos', '0');
 INSERT INTO gen_config (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, nombre, seccion, valor) VALUES (3, '827ec589-3cc7-5342-b50b-c12dc771c667', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'usarRecordatorios', 'documentos', '1');
-
-INSERT INTO seg_rol (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, rol) VALUES (1, 'f2082029-b1f4-5e53-85c0-be832538635b', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Administrador');
-INSERT INTO seg_rol (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, rol) VALUES (2, 'f286e76c-3a86-5913-95af-f89a320038e7', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Proveedor');
-INSERT INTO seg_rol (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, rol) VALUES (3, '75cc60eb-a413-5fbc-aef0-f4f4e8ac6788', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Consulta');
 
 INSERT INTO seg_perfil (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, perfil, paraCliente, paraProveedor) VALUES (1, '21b0c4f8-d681-552e-b581-71e22fcf8d45', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Interno', 0, 0);
 INSERT INTO seg_perfil (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, perfil, paraCliente, paraProveedor) VALUES (2, '1d663f37-2ce7-54a8-b6b5-f71842ac1d1f', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Proveedor', 0, 1);
@@ -84,11 +78,6 @@ INSERT INTO ter_contacto_sucursal (id, uid, active, empresa, licencia, id_usuari
 INSERT INTO ter_contacto_sucursal (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_contacto, id_sucursal) VALUES (2, 'c2cd142a-1909-5c08-9411-22c5b291552c', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 2, 2);
 INSERT INTO ter_contacto_sucursal (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_contacto, id_sucursal) VALUES (3, '04af08ca-5b90-5c9f-982f-7a8fe31f0973', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 3, 1);
 
-INSERT INTO doc_tipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoDocumento) VALUES (4, '0e4916fc-fc36-5943-a0f0-67636eb55f48', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Cotización');
-INSERT INTO doc_tipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoDocumento) VALUES (5, '0e2987ef-3dec-5f24-b8dd-fe5b96872ba6', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Orden de trabajo');
-INSERT INTO doc_tipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoDocumento) VALUES (7, '73024a42-2f1a-5ab2-816e-97f412189cea', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Alquiler');
-INSERT INTO doc_tipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoDocumento) VALUES (11, 'ed255c62-e3d9-5c80-b16a-784e6f172606', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Documento de gasto');
-
 INSERT INTO doc_subtipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, subtipoDocumento, id_tipoDocumento) VALUES (1, 'c7cf6615-0167-5f69-9862-037d1e43b149', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Cotización estándar', 4);
 INSERT INTO doc_subtipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, subtipoDocumento, id_tipoDocumento) VALUES (2, 'eb02cbe2-1d5e-5127-a040-43c3d4c8485b', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Cotización de servicio', 4);
 INSERT INTO doc_subtipoDocumento (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, subtipoDocumento, id_tipoDocumento) VALUES (3, 'baa99dba-954d-5ddc-99d4-6952d30a3ec6', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'OT correctiva', 5);
@@ -129,13 +118,6 @@ INSERT INTO gas_gasto (id, uid, active, empresa, licencia, id_usuario_creo, fech
 INSERT INTO gas_gasto (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, gasto, gasto_codigo, fecha_ff, id_tipogasto) VALUES (2, '0d91c115-b7f7-511b-a64d-5e17bf8e55ad', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Transporte', 'GO-01', '2026-12-01 00:00:00', 2);
 INSERT INTO gas_gasto (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, gasto, gasto_codigo, fecha_ff, id_tipogasto) VALUES (3, '1ba0893d-f652-5387-96bd-e3b539d04cb6', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Repuestos', 'GO-02', '2026-12-01 00:00:00', 2);
 
-INSERT INTO cat_tipoCatalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoCatalogo) VALUES (1, '9a3f8155-48df-5fb7-a0af-f53498055297', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Equipo');
-INSERT INTO cat_tipoCatalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoCatalogo) VALUES (2, '51ce701b-0f4f-5e58-80bb-55f64bac5950', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Repuesto');
-INSERT INTO cat_tipoCatalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoCatalogo) VALUES (3, '78db25ed-f76d-534b-8993-53c7772d0658', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Insumo');
-INSERT INTO cat_tipoCatalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoCatalogo) VALUES (4, '92950776-e330-5686-ad0d-53d57753830f', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Herramienta');
-INSERT INTO cat_tipoCatalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoCatalogo) VALUES (5, '67046de7-95fe-5500-9887-91f38faf1b9e', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Accesorio');
-INSERT INTO cat_tipoCatalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoCatalogo) VALUES (6, 'c705b91b-16c6-543b-bab2-8e00291a5d96', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Otro / servicio');
-
 INSERT INTO cat_catalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, catalogo, catalogo_codigo, id_tipoCatalogo) VALUES (1, 'bb605b0c-56b2-5653-ba0b-9b6182998638', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Compresor industrial', 'EQ-001', 1);
 INSERT INTO cat_catalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, catalogo, catalogo_codigo, id_tipoCatalogo) VALUES (2, '945b9213-c854-52f6-891f-3951b277d4cb', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Servicio de transporte', 'SV-001', 6);
 INSERT INTO cat_catalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, catalogo, catalogo_codigo, id_tipoCatalogo) VALUES (3, '74ee7a40-365d-5cbc-a044-cc769cc3f18d', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Filtro de aire', 'RP-001', 2);
@@ -143,9 +125,6 @@ INSERT INTO cat_catalogo (id, uid, active, empresa, licencia, id_usuario_creo, f
 INSERT INTO cat_catalogo (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, catalogo, catalogo_codigo, id_tipoCatalogo) VALUES (5, '62a4f20f-d2e1-599c-a011-f6927f3fcca2', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Correa de transmisión', 'RP-003', 2);
 
 INSERT INTO cat_catalogo_otro (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, costo) VALUES (2, 'e980e98e-1ec8-5300-b448-e9b241a6f826', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 180000.0);
-
-INSERT INTO cat_bodega (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, bodega) VALUES (1, '065fd6e7-450a-572f-926b-3bdd28161260', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Bodega principal');
-INSERT INTO cat_bodega (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, bodega) VALUES (2, 'ff1f3622-38a2-5e03-a0b7-8a6e49ea0ef9', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Bodega norte');
 
 INSERT INTO cat_catalogo_bodega (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_catalogo, id_bodega, costo) VALUES (1, 'bc6ec624-76b8-5638-8c41-f32f471fb872', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 3, 1, 25000.0);
 INSERT INTO cat_catalogo_bodega (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_catalogo, id_bodega, costo) VALUES (2, '64fd467f-b4a2-52ea-b5cd-c0c70596b952', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 3, 2, 26500.0);
@@ -155,9 +134,6 @@ INSERT INTO cat_versionEquipo (id, uid, active, empresa, licencia, id_usuario_cr
 
 INSERT INTO cat_versionEquipo_detalle (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_versionEquipo, id_catalogo, cantidad) VALUES (1, '60d6393a-7b5f-58b9-9063-f5dff8b4df65', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 3, 2.0);
 INSERT INTO cat_versionEquipo_detalle (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, id_versionEquipo, id_catalogo, cantidad) VALUES (2, '16587795-81d0-55ad-8494-89f042f4ce85', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 1, 5, 1.0);
-
-INSERT INTO equ_tipoFalla (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoFalla) VALUES (1, '5a4dcd0c-892b-5553-b40a-afb2016ddd00', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Falla');
-INSERT INTO equ_tipoFalla (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, tipoFalla) VALUES (2, '52f98919-8cc0-5246-9993-52c818e16570', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Causa');
 
 INSERT INTO equ_falla (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, falla, falla_codigo, id_falla, id_tipoFalla, procedimiento) VALUES (1, 'd445f628-448f-5572-aafe-fe2f6553b0ed', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Falla eléctrica', 'FA-001', 0, 1, 'Revisar tablero y conexiones.');
 INSERT INTO equ_falla (id, uid, active, empresa, licencia, id_usuario_creo, fechaCreacion, falla, falla_codigo, id_falla, id_tipoFalla, procedimiento) VALUES (2, '189c4676-44ce-5a22-94a8-5e1577c5a01b', 1, 1, 'DEMO', 1, '2026-12-01 08:00:00', 'Falla mecánica', 'FA-002', 0, 1, 'Inspeccionar piezas móviles.');
