@@ -158,9 +158,9 @@ Public Class listaBusqueda
         Dim l_str_valores() As String = postCollection.GetValues(UniqueID)
         Dim l_str_nuevo As String = If(l_str_valores Is Nothing, "", String.Join(",", l_str_valores))
         If Not a_bol_multiple AndAlso l_str_nuevo.Contains(",") Then l_str_nuevo = l_str_nuevo.Split(","c)(0)
-        If l_str_nuevo = a_str_valor Then Return False
+        Dim l_str_anterior As String = a_str_valor
         a_str_valor = l_str_nuevo
-        Return True
+        Return a_str_valor <> l_str_anterior
     End Function
 
     Public Sub RaisePostDataChangedEvent() Implements IPostBackDataHandler.RaisePostDataChangedEvent
