@@ -318,8 +318,9 @@ Partial Class controles_seg_gas_detalleGasto
             Dim l_obj_gas_tipoGasto As New capadatos.samm_datos.gas_tipoGasto(
                l_obj_gas_gasto.a_int_id_tipogasto, -1)
 
-            ' Tipos de gasto with code "REG" skip the adjustment of OT report costs.
-            If l_obj_gas_tipoGasto.a_str_tipoGasto_codigo <> "REG" Then
+            ' Tipos de gasto with code "REG" skip the adjustment of OT report costs, and so does a
+            ' failed link update, whose error is kept.
+            If l_str_resultado = "" AndAlso l_obj_gas_tipoGasto.a_str_tipoGasto_codigo <> "REG" Then
                 l_str_resultado = (New Gasto).f_str_ajustarGastosOtsReporte(0, l_obj_gas_detalleGasto.a_int_id, l_obj_gas_detalleGasto.a_int_id_gasto, f_int_usuarioActual(), f_str_empresaActual(), f_str_licencia(True))
             End If
 
@@ -371,28 +372,28 @@ Partial Class controles_seg_gas_detalleGasto
 
         If fec_fecha_ff.Texto <> "" Then
             ' The dd/MM/yyyy text matches style 103 in the conversion. fec_fecha_ff is the lower
-            ' bound and fec_fecha_ff_bus the upper one.
+            ' bound and fec_fecha_ff_bus the upper one, whose whole day is included.
             l_str_filtro += " and [fecha_ff] >= convert(smalldatetime, '" & Format(fec_fecha_ff.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
         End If
 
         If fec_fecha_ff_bus.Texto <> "" Then
-            l_str_filtro += " and [fecha_ff] <= convert(smalldatetime, '" & Format(fec_fecha_ff_bus.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
+            l_str_filtro += " and [fecha_ff] < convert(smalldatetime, '" & Format(fec_fecha_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
         End If
-        ' Numeric bounds are added only when IsNumeric accepts the text, and the text is inserted
-        ' as typed.
+        ' Numeric bounds are added only when IsNumeric accepts the text (in the current culture),
+        ' and go into the SQL with a decimal point and no thousands separator.
         If txt_valor.Text <> "" AndAlso IsNumeric(txt_valor.Text) Then
-            l_str_filtro += " and [valor] >= " & txt_valor.Text
+            l_str_filtro += " and [valor] >= " & CDbl(txt_valor.Text).ToString(CultureInfo.InvariantCulture)
         End If
 
         If txt_valor_bus.Text <> "" AndAlso IsNumeric(txt_valor_bus.Text) Then
-            l_str_filtro += " and [valor] <= " & txt_valor_bus.Text
+            l_str_filtro += " and [valor] <= " & CDbl(txt_valor_bus.Text).ToString(CultureInfo.InvariantCulture)
         End If
         If txt_cantidad.Text <> "" AndAlso IsNumeric(txt_cantidad.Text) Then
-            l_str_filtro += " and [cantidad] >= " & txt_cantidad.Text
+            l_str_filtro += " and [cantidad] >= " & CDbl(txt_cantidad.Text).ToString(CultureInfo.InvariantCulture)
         End If
 
         If txt_cantidad_bus.Text <> "" AndAlso IsNumeric(txt_cantidad_bus.Text) Then
-            l_str_filtro += " and [cantidad] <= " & txt_cantidad_bus.Text
+            l_str_filtro += " and [cantidad] <= " & CDbl(txt_cantidad_bus.Text).ToString(CultureInfo.InvariantCulture)
         End If
 
         If bus_gasto.ValorSeleccionado <> -1 Then

@@ -334,19 +334,20 @@ Partial Class controles_seg_equ_pagoAlquiler
         End If
         If Me.fec_fechaEsperadaPago_ff.Texto <> "" Then
             ' The dd/MM/yyyy format must match SQL style 103, which reads day first. Only the date
-            ' part is sent, so each bound is midnight of the chosen day.
+            ' part is sent: a lower bound is midnight of the chosen day, and an upper bound stops
+            ' before midnight of the next one, so the whole chosen day is included.
             l_str_filtro &= " and [fechaEsperadaPago_ff] >= convert(smalldatetime, '" & Format(Me.fec_fechaEsperadaPago_ff.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
         End If
 
         If Me.fec_fechaEsperadaPago_ff_bus.Texto <> "" Then
-            l_str_filtro &= " and [fechaEsperadaPago_ff] <= convert(smalldatetime, '" & Format(Me.fec_fechaEsperadaPago_ff_bus.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
+            l_str_filtro &= " and [fechaEsperadaPago_ff] < convert(smalldatetime, '" & Format(Me.fec_fechaEsperadaPago_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
         End If
         If Me.fec_fecha_factura_ff.Texto <> "" Then
             l_str_filtro &= " and [fecha_factura_ff] >= convert(smalldatetime, '" & Format(Me.fec_fecha_factura_ff.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
         End If
 
         If Me.fec_fecha_factura_ff_bus.Texto <> "" Then
-            l_str_filtro &= " and [fecha_factura_ff] <= convert(smalldatetime, '" & Format(Me.fec_fecha_factura_ff_bus.FechaSeleccionada, "dd/MM/yyyy") & "',103)"
+            l_str_filtro &= " and [fecha_factura_ff] < convert(smalldatetime, '" & Format(Me.fec_fecha_factura_ff_bus.FechaSeleccionada.AddDays(1), "dd/MM/yyyy") & "',103)"
         End If
 
         Return l_str_filtro

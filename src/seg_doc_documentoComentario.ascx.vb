@@ -1650,7 +1650,7 @@ Partial Class controles_seg_doc_documentoComentario
 
             For Each m_dtr_padre In m_dtt_padres.Rows
 
-                m_dtt_hijos = capadatos.samm_datos.doc_documentoComentario.f_dttdoc_documentoComentarios("active = 1 and id = " & m_dtr_padre("id") & " or id_documentocomentario = " & m_dtr_padre("id") & " ", "  id_documentoComentario asc ,doc_documento_fecha_fh desc", "id as id," +
+                m_dtt_hijos = capadatos.samm_datos.doc_documentoComentario.f_dttdoc_documentoComentarios("active = 1 and (id = " & m_dtr_padre("id") & " or id_documentocomentario = " & m_dtr_padre("id") & ") ", "  id_documentoComentario asc ,doc_documento_fecha_fh desc", "id as id," +
                                                                                                                                                                                                        "documentoComentario as doc_documentocomentario_documentocomentario," +
                                                                                                                                                                                                        "comentario as doc_documentocomentario_comentario," +
                                                                                                                                                                                                        "fechaCreacion as doc_documento_fecha_fh," +
@@ -1680,7 +1680,7 @@ Partial Class controles_seg_doc_documentoComentario
                         m_str_mensaje = l_doc_documentoComentario.f_strActualizar(Nothing)
 
                         If m_str_mensaje <> "" Then
-                            Exit For
+                            Throw New Exception(Resources.res_mensajes.errorGuardar + m_str_mensaje)
                         End If
                         l_doc_documentoComentario = Nothing
                     Else
@@ -1700,7 +1700,7 @@ Partial Class controles_seg_doc_documentoComentario
                             m_str_mensaje = l_doc_documentoComentario.f_strActualizar(Nothing)
 
                             If m_str_mensaje <> "" Then
-                                Exit For
+                                Throw New Exception(Resources.res_mensajes.errorGuardar + m_str_mensaje)
                             End If
                             l_doc_documentoComentario = Nothing
                         End If
@@ -1778,7 +1778,7 @@ Partial Class controles_seg_doc_documentoComentario
 
         If (a_dtt_tecnicos.Rows.Count = 0 Or p_bol_fecha) And Me.a_enu_estadoFormulario <> samm_logica.enu_estadoFormulario.Busqueda Then
             Dim m_int_usuario As Integer
-            m_dat_fecha = CDate(Now.ToString("dd/MM/yyyy 00:00"))
+            m_dat_fecha = Today
             m_str_id = IIf(Request.QueryString("d") <> Nothing, IIf(Request.QueryString("id") <> Nothing, "and [id_documento.ot]= " & CLng(Val(Request.QueryString("d"))) & "and id=" & CLng(Val(Request.QueryString("id"))), "and [id_documento.ot]= " & CLng(Val(Request.QueryString("d")))), "")
             m_str_id += IIf(Request.QueryString("id") <> Nothing, "and id=" & CLng(Val(Request.QueryString("id"))), "")
 
@@ -1820,8 +1820,9 @@ Partial Class controles_seg_doc_documentoComentario
 
                 Dim m_dtv As New DataView(l_dtt_usuarios, "id=" & l_seg_usuario.a_int_id, "", DataViewRowState.CurrentRows)
 
+                ' Un usuario que ya no está en la lista (deshabilitado o sin acceso) sigue con su nombre.
                 Me.a_dtt_tecnicos.Rows.Add(Me.a_dtt_tecnicos.NewRow)
-                Me.a_dtt_tecnicos.Rows(Me.a_dtt_tecnicos.Rows.Count - 1)("tecnico") = m_dtv(0)("nombre")
+                Me.a_dtt_tecnicos.Rows(Me.a_dtt_tecnicos.Rows.Count - 1)("tecnico") = If(m_dtv.Count > 0, m_dtv(0)("nombre"), l_seg_usuario.a_str_nombre)
                 Me.a_dtt_tecnicos.Rows(Me.a_dtt_tecnicos.Rows.Count - 1)("id") = l_seg_usuario.a_int_id
 
             ElseIf Request.QueryString("d") <> Nothing Then

@@ -581,8 +581,8 @@ Public Class controles_seg_ter_tercero
 
             'Si el registro del tercero ya se almaceno en base de datos
             If l_ter_tercero.a_int_id > 0 Then
-                'Se guardan las listas de precio
-                l_error = New samm_logica.Tercero().f_str_asignarListasTercero(l_ter_tercero.a_int_id, Me.bus_listaprecios.ValorSeleccionado, web.f_int_usuarioActual, web.f_str_empresaActual, web.f_str_licencia(True))
+                'Se guardan las listas de precio; el error de un paso anterior se conserva
+                l_error &= New samm_logica.Tercero().f_str_asignarListasTercero(l_ter_tercero.a_int_id, Me.bus_listaprecios.ValorSeleccionado, web.f_int_usuarioActual, web.f_str_empresaActual, web.f_str_licencia(True))
             End If
 
         Else
@@ -590,10 +590,11 @@ Public Class controles_seg_ter_tercero
             If l_ter_tercero.a_int_id > 0 Then
                 'Se actualizan las listas de precio y los sectores (los no marcados quedan inactivos)
                 l_error = New samm_logica.Tercero().f_str_asignarListasTercero(l_ter_tercero.a_int_id, Me.bus_listaprecios.ValorSeleccionado, web.f_int_usuarioActual, web.f_str_empresaActual, web.f_str_licencia(True))
-                l_error = New capadatos.samm_datos.ter_tercero_sector(web.f_int_usuarioActual).f_str_actualizarXtercero(samm_logica.Miscelanea.f_intV_crearLista(bus_sector.ValorSeleccionado), l_ter_tercero.a_int_id, web.f_str_empresaActual("ter_tercero"), web.f_str_licencia(True))
+                l_error &= New capadatos.samm_datos.ter_tercero_sector(web.f_int_usuarioActual).f_str_actualizarXtercero(samm_logica.Miscelanea.f_intV_crearLista(bus_sector.ValorSeleccionado), l_ter_tercero.a_int_id, web.f_str_empresaActual("ter_tercero"), web.f_str_licencia(True))
             End If
             ' On update, the record fields have already been copied onto the loaded entity above.
-            l_error = l_ter_tercero.f_strActualizar(Nothing)
+            ' The errors of the lists are kept beside the update's own.
+            l_error &= l_ter_tercero.f_strActualizar(Nothing)
         End If
 
         'Crear documento prospecto
@@ -609,8 +610,8 @@ Public Class controles_seg_ter_tercero
         End If
 
         If l_error <> "" Then
-            ' Any error text, from whichever step set it last, ends the save with an exception
-            ' prefixed by errorGuardar. Steps that already wrote rows, such as the insert, contact
+            ' Any error text the steps left (a list's error is kept beside the others) ends the save
+            ' with an exception prefixed by errorGuardar. Steps that already wrote rows, such as the insert, contact
             ' or branch, are not undone here. Because of the throw, imbGuardar_Click never raises
             ' "guardarRegistro" after a failed save.
             Throw New Exception(Resources.res_mensajes.errorGuardar & l_error)
@@ -626,11 +627,14 @@ Public Class controles_seg_ter_tercero
                 Else
                     CType(Me.Page.Master, samm_web.MasterPage).s_aplicarScript(Me, "window.close();", False)
                 End If
-                ' On insert, sectors are written here, after the tercero has its id.
-                ' bus_sector holds a comma-separated id list that is turned into an integer list
-                ' here.
+                ' On insert, sectors are written here, after the tercero has its id; their error
+                ' ends the save like the others. bus_sector holds a comma-separated id list that is
+                ' turned into an integer list here.
                 If l_error = "" And bus_sector.ValorSeleccionado <> "" Then
                     l_error = (New capadatos.samm_datos.ter_tercero_sector(web.f_int_usuarioActual).f_str_actualizarXtercero(samm_logica.Miscelanea.f_intV_crearLista(bus_sector.ValorSeleccionado), l_ter_tercero.a_int_id, web.f_str_empresaActual("ter_tercero"), web.f_str_licencia(True)))
+                End If
+                If l_error <> "" Then
+                    Throw New Exception(Resources.res_mensajes.errorGuardar & l_error)
                 End If
                 Me.s_cambiarEstadoControles()
             ElseIf l_error = "" Then
@@ -1096,14 +1100,18 @@ Public Class controles_seg_ter_tercero
     End Sub
 
     ''' <summary>
-    ''' This links an existing contact to a branch as an active row.
+    ''' This links an existing contact to a branch as an active row. A failed link ends the save
+    ''' with an exception prefixed by errorGuardar.
     ''' </summary>
     Public Sub asignarContacto(ByVal p_int_id_sucursal As Integer, ByVal p_int_id_contacto As Integer)
         Dim l_ter_contacto_sucursal As New capadatos.samm_datos.ter_contacto_sucursal(web.f_int_usuarioActual)
         l_ter_contacto_sucursal.a_int_id_contacto = p_int_id_contacto
         l_ter_contacto_sucursal.a_int_id_sucursal = p_int_id_sucursal
         l_ter_contacto_sucursal.a_bol_active = True
-        l_ter_contacto_sucursal.f_strInsertar(web.f_str_licencia(True), web.f_str_empresaActual, Nothing)
+        Dim l_error As String = l_ter_contacto_sucursal.f_strInsertar(web.f_str_licencia(True), web.f_str_empresaActual, Nothing)
+        If l_error <> "" Then
+            Throw New Exception(Resources.res_mensajes.errorGuardar & l_error)
+        End If
     End Sub
 
     ''' <summary>

@@ -125,6 +125,11 @@ Public Class PruebasDetalleGasto
         Dim l_ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() f_cli_guardar(f_str_unico("falla-prueba"), "?gas=2"))
         Assert.Contains("No se pudo guardar el registro: ", l_ex.Message)
         Assert.DoesNotContain("grd_registros", l_ex.Message)
+        ' The line is stored but its OT links fail: gasto 2 is no REG, and its adjustment does not hide that.
+        tablas.f_int_ejecutar("create trigger if not exists prueba_fallaOtDetalleGasto before insert on gas_documento_ot_detalleGasto " &
+                              "when (select detalleGasto from gas_detalleGasto where id=new.id_detallegasto) like 'falla-ot%' begin select raise(abort, 'falla de prueba'); end", Nothing)
+        l_ex = Assert.ThrowsAny(Of Exception)(Sub() f_cli_guardar(f_str_unico("falla-ot"), "?gas=2"))
+        Assert.Contains("No se pudo guardar el registro: ", l_ex.Message)
     End Sub
 
     <Fact>
@@ -156,6 +161,7 @@ Public Class PruebasDetalleGasto
         Dim l_valorFuera As gas_detalleGasto = f_det_crear(900, 7, 5, l_dat_fecha)
         Dim l_otraFecha As gas_detalleGasto = f_det_crear(777.25, 7, 5, l_dat_fecha.AddDays(3))
         Dim l_otroCatalogo As gas_detalleGasto = f_det_crear(777.25, 7, 3, l_dat_fecha)
+        Dim l_finConHora As gas_detalleGasto = f_det_crear(777.25, 7, 5, l_dat_fecha.AddDays(1).AddHours(10).AddMinutes(30))
 
         Dim l_cli As New ClienteWeb()
         l_cli.f_str_abrir(c_str_pagina)
@@ -176,6 +182,13 @@ Public Class PruebasDetalleGasto
         Assert.DoesNotContain(l_valorFuera.a_str_detalleGasto, l_str_html)
         Assert.DoesNotContain(l_otraFecha.a_str_detalleGasto, l_str_html)
         Assert.DoesNotContain(l_otroCatalogo.a_str_detalleGasto, l_str_html)
+        Assert.Contains(">" & l_finConHora.a_str_detalleGasto & "</a>", l_str_html)
+        ' A bound with the culture's thousands separator.
+        l_cli.s_poner("txt_valor", "800")
+        l_cli.s_poner("txt_valor_bus", "1,000")
+        l_str_html = l_cli.f_str_pulsarImagen("imbGuardar")
+        Assert.Contains(">" & l_valorFuera.a_str_detalleGasto & "</a>", l_str_html)
+        Assert.DoesNotContain(l_sitio.a_str_detalleGasto, l_str_html)
     End Sub
 
     <Fact>

@@ -244,5 +244,12 @@ Public Class PruebasDocumentoComentario
         Assert.Equal("4", f_str_tecnicos(f_cli_abierto("?d=4&prg=1")))
         Dim l_int_id As Integer = f_int_comentario(f_str_unico("usuarios"), "", False, False, 4, Today.AddDays(2))
         Assert.Equal("0,4", f_cli_abierto("?id=" & l_int_id).f_str_valor("comentarioUsuarios"))
+        ' Its technician no longer enabled: the comment still opens, with him in the grid.
+        tablas.f_int_ejecutar("update seg_usuario set habilitado=0 where id=4", Nothing)
+        Try
+            Assert.Equal("4", f_str_tecnicos(f_cli_abierto("?id=" & l_int_id)))
+        Finally
+            tablas.f_int_ejecutar("update seg_usuario set habilitado=1 where id=4", Nothing)
+        End Try
     End Sub
 End Class

@@ -152,6 +152,7 @@ Public Class PruebasPagoAlquiler
         Dim l_montoFuera As equ_pagoAlquiler = f_pag_pago(l_int_alquiler, 900, l_dat_fecha, l_dat_fecha, l_str_factura)
         Dim l_fechaFuera As equ_pagoAlquiler = f_pag_pago(l_int_alquiler, 500, l_dat_fecha, l_dat_fecha.AddDays(5), l_str_factura)
         Dim l_otroAlquiler As equ_pagoAlquiler = f_pag_pago(f_int_alquiler(), 500, l_dat_fecha, l_dat_fecha, l_str_factura)
+        Dim l_finConHora As equ_pagoAlquiler = f_pag_pago(l_int_alquiler, 500, l_dat_fecha.AddHours(10.5), l_dat_fecha.AddDays(1).AddHours(10.5), l_str_factura)
 
         ' Without rights the page opens in search, with the rental of ?alq fixed.
         Dim l_cli As New ClienteWeb("consulta")
@@ -163,12 +164,14 @@ Public Class PruebasPagoAlquiler
         l_cli.s_poner("fec_fechaEsperadaPago_ff$txt_fecha", "09/05/2031")
         l_cli.s_poner("fec_fechaEsperadaPago_ff_bus$txt_fecha", "11/05/2031")
         l_cli.s_poner("fec_fecha_factura_ff$txt_fecha", "10/05/2031")
+        l_cli.s_poner("fec_fecha_factura_ff_bus$txt_fecha", "10/05/2031")
         l_cli.s_poner("txt_numeroFactura", l_str_factura)
         Dim l_str_html As String = l_cli.f_str_pulsarImagen("imbGuardar")
         Assert.Contains(">" & l_sitio.a_str_pagoAlquiler & "</a>", l_str_html)
         Assert.DoesNotContain(l_montoFuera.a_str_pagoAlquiler, l_str_html)
         Assert.DoesNotContain(l_fechaFuera.a_str_pagoAlquiler, l_str_html)
         Assert.DoesNotContain(l_otroAlquiler.a_str_pagoAlquiler, l_str_html)
+        Assert.Contains(">" & l_finConHora.a_str_pagoAlquiler & "</a>", l_str_html)
     End Sub
 
     <Fact>

@@ -233,6 +233,33 @@ Public Class PruebasTercero
         Assert.DoesNotContain("s_mostrarBocadillo", l_cli.a_str_html)
     End Sub
 
+    <Fact>
+    Public Sub s_pasoQueFalla_seMuestraYNoCierra()
+        ' Triggers of the test's own make these terceros' contact, price list or sector rows fail
+        ' (an integer overflow: an error text with no success mark "A" in it).
+        For Each l_str As String() In {({"ter_contacto", "new.contacto"}), ({"ter_tercero_listaprecio", "(select tercero from ter_tercero where id=new.id_tercero)"}),
+                                       ({"ter_tercero_sector", "(select tercero from ter_tercero where id=new.id_tercero)"})}
+            tablas.f_int_ejecutar("create trigger if not exists prueba_falla_" & l_str(0) & " before insert on " & l_str(0) & " when " & l_str(1) &
+                                  " like 'falla-" & l_str(0) & "%' begin select abs(-9223372036854775808); end", Nothing)
+        Next
+        Dim l_fn_guardar As Func(Of ClienteWeb, String) = Function(c) Assert.ThrowsAny(Of Exception)(Sub() c.f_str_pulsarImagen("imbGuardar")).Message
+        ' New: its contact fails, the price lists after it do not; then its sectors fail.
+        For Each l_str As String In {"ter_contacto", "ter_tercero_sector"}
+            Dim l_cli As New ClienteWeb()
+            l_cli.f_str_abrir(c_str_pagina)
+            s_llenarCliente(l_cli, f_str_unico("falla-" & l_str), f_str_unico("NIT"))
+            If l_str = "ter_contacto" Then l_cli.s_poner("txt_contacto", f_str_unico("falla-ter_contacto"))
+            Assert.Contains("No se pudo guardar el registro: ", l_fn_guardar(l_cli))
+        Next
+        ' Update: its new price list fails.
+        Dim l_ter As ter_tercero = f_ter_crear("2", "1")
+        tablas.f_int_ejecutar("update ter_tercero set tercero=@p0 where id=@p1", Nothing, f_str_unico("falla-ter_tercero_listaprecio"), l_ter.a_int_id)
+        Dim l_cli_actualizar As New ClienteWeb()
+        l_cli_actualizar.f_str_abrir(c_str_pagina & "?id=" & l_ter.a_int_id)
+        l_cli_actualizar.s_poner("bus_listaprecios$lst_listado", "1" & c_str_nul & "3")
+        Assert.Contains("No se pudo guardar el registro: ", l_fn_guardar(l_cli_actualizar))
+    End Sub
+
     ''' <summary>
     ''' No page of the first commit calls editarContacto: the test calls it on an instance of the
     ''' form's class, as the page holding the form would.
