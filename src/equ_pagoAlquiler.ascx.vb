@@ -3,7 +3,7 @@ Imports System.Web.UI
 Imports System.Web.UI.WebControls
 Imports samm_logica.Aplicacion
 Imports samm_web.web
-Imports CajaHerramientas
+Imports AjaxControlToolkit
 Imports samm_web
 Imports samm_controles
 
