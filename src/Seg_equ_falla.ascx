@@ -32,7 +32,7 @@
     <asp:ValidationSummary ID="vlsFormulario" runat="server" ValidationGroup="form" CssClass="vls_formulario" />
     <asp:Label ID="lblMensaje" runat="server" CssClass="lblMensaje" />
     <div class="pan_botones">
-        <ctl:BotonImagen ID="imbGuardar" runat="server" AlternateText="Guardar" ValidationGroup="form" />
+        <asp:ImageButton ID="imbGuardar" runat="server" AlternateText="Guardar" ValidationGroup="form" />
     </div>
 </asp:Panel>
 <uc:bocadillo ID="Bocadillo" runat="server" />

@@ -137,7 +137,7 @@ Partial Public Class controles_seg_equ_falla
 	'''Auto-generated field.
 	'''To modify move field declaration from designer file to code-behind file.
 	'''</remarks>
-	Protected WithEvents imbGuardar As Global.controles.BotonImagen
+	Protected WithEvents imbGuardar As Global.System.Web.UI.WebControls.ImageButton
 	
 	'''<summary>
 	'''pan_formulario control.

@@ -75,7 +75,7 @@
     </table>
     <asp:ValidationSummary ID="vlsFormulario" runat="server" ValidationGroup="form" CssClass="vls_formulario" />
     <div class="pan_botones">
-        <ctl:BotonImagen ID="imbGuardar" runat="server" AlternateText="Guardar" ValidationGroup="form" />
+        <asp:ImageButton ID="imbGuardar" runat="server" AlternateText="Guardar" ValidationGroup="form" />
     </div>
 </asp:Panel>
 <uc:bocadillo ID="Bocadillo" runat="server" />

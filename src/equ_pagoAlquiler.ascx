@@ -73,7 +73,7 @@
     <asp:ValidationSummary ID="vlsFormulario" runat="server" ValidationGroup="form" CssClass="vls_formulario" />
     <asp:Label ID="lbl_mensaje" runat="server" CssClass="lbl_mensaje" />
     <div class="pan_botones">
-        <ctl:BotonImagen ID="imbGuardar" runat="server" AlternateText="Guardar" ValidationGroup="form" />
+        <asp:ImageButton ID="imbGuardar" runat="server" AlternateText="Guardar" ValidationGroup="form" />
     </div>
 </asp:Panel>
 <uc:bocadillo ID="Bocadillo" runat="server" />

@@ -286,7 +286,7 @@ Partial Public Class controles_seg_doc_documentoComentario
     '''Campo generado automáticamente.
     '''Para modificarlo, mueva la declaración del campo del archivo del diseñador al archivo de código subyacente.
     '''</remarks>
-    Protected WithEvents imbGuardar As Global.controles.BotonImagen
+    Protected WithEvents imbGuardar As Global.System.Web.UI.WebControls.ImageButton
 
     '''<summary>
     '''Control pan_formulario.

@@ -81,7 +81,7 @@ Public Class controles_seg_ter_tercero
     Protected WithEvents tr_crearDocumento As Global.System.Web.UI.HtmlControls.HtmlTableRow
     Protected WithEvents vlsFormulario As Global.System.Web.UI.WebControls.ValidationSummary
     Protected WithEvents lbl_mensaje As Global.System.Web.UI.WebControls.Label
-    Protected WithEvents imbGuardar As Global.controles.BotonImagen
+    Protected WithEvents imbGuardar As Global.System.Web.UI.WebControls.ImageButton
     Protected WithEvents pan_formulario As Global.System.Web.UI.WebControls.Panel
     Protected WithEvents hddEstadoFormulario As Global.System.Web.UI.WebControls.HiddenField
     Protected WithEvents Bocadillo As controles_general_bocadillo
