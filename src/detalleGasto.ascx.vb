@@ -88,7 +88,6 @@ Partial Class controles_seg_gas_detalleGasto
             txt_valor.CssClass = "txt_numero_blo"
             txt_cantidad.CssClass = "txt_numero_blo"
             bus_gasto.CssClass = "_blo"
-            bus_gasto.CssClass = "_blo"
             bus_gasto_gasto.CssClass = "_blo"
             bus_catalogo.CssClass = "_blo"
         End If
@@ -302,9 +301,6 @@ Partial Class controles_seg_gas_detalleGasto
             l_str_resultado = l_obj_gas_detalleGasto.f_strActualizar(Nothing)
         End If
         If l_str_resultado = "" Then
-
-            Dim l_obj_gas_documento_ot_detalleGasto As New capadatos.samm_datos.gas_documento_ot_detalleGasto(
-            f_int_usuarioActual())
 
             ' The comma list from bus_ot becomes the full set of OT links for this line.
             l_str_resultado = New capadatos.samm_datos.gas_documento_ot_detalleGasto(f_int_usuarioActual()).f_str_actualizarXdetalleGasto(
@@ -528,8 +524,6 @@ Partial Class controles_seg_gas_detalleGasto
                     bus_gasto_gasto.a_bln_obligatorio = True
                     bus_gasto_gasto.a_bol_deshabilitar = True
                 Case Else
-                    bus_gasto.a_str_filtros = "id=" & Request.QueryString("gas")
-                    bus_gasto.ValorSeleccionado = CInt(Request.QueryString("gas"))
                     bus_gasto_gasto.Visible = False
                     bus_gasto.Visible = True
 

@@ -180,7 +180,6 @@ Public Class controles_seg_ter_tercero
         rbl_esProveedor.Attributes("onChange") = s_funcionJavascriptRBL()
         rbl_esTransportador.Attributes("onChange") = s_funcionJavascriptRBL()
         rbl_esFabricante.Attributes("onChange") = s_funcionJavascriptRBL()
-        rbl_esFabricante.Attributes("onChange") = s_funcionJavascriptRBL()
         rbl_esProspecto.Attributes("onChange") = s_funcionJavascriptRBL()
         ' The NIT pattern comes from the general config of the current company. An empty value
         ' turns off the format check.
@@ -1042,10 +1041,6 @@ Public Class controles_seg_ter_tercero
             rfv_direccion.Enabled = True
             rev_nit.Enabled = True
 
-            rfv_esCliente.Enabled = True
-            rfv_esProveedor.Enabled = True
-            rfv_esTransportador.Enabled = True
-            rfv_esFabricante.Enabled = True
             rfv_esCliente.Enabled = True
             rfv_esProveedor.Enabled = True
             rfv_esTransportador.Enabled = True
