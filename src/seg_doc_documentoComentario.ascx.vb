@@ -851,7 +851,6 @@ Partial Class controles_seg_doc_documentoComentario
     Private Function f_str_eliminar(ByVal p_str_noAgregar As String, ByVal p_dtt As DataTable) As String
 
         Dim m_str_mensaje As String = ""
-        Dim m_dtt As DataTable = Nothing
         Dim m_doc_documentoComentario As capadatos.samm_datos.doc_documentoComentario = Nothing
 
         For Each m_row As DataRow In p_dtt.Rows
@@ -965,11 +964,9 @@ Partial Class controles_seg_doc_documentoComentario
         Dim m_int_idComentarioActual As Integer
         Dim m_str_mensaje As String
         Dim m_doc_documentoComentarioNuevo As capadatos.samm_datos.doc_documentoComentario = Nothing
-        Dim m_idComentarioSeleccionado As Integer
 
         m_str_mensaje = ""
         m_lts = New ArrayList
-        m_idComentarioSeleccionado = 0
         m_dtt = Nothing
         m_int_idUsuario = 0
         m_int_idComentarioExistente = 0
@@ -995,8 +992,6 @@ Partial Class controles_seg_doc_documentoComentario
         If bus_contacto.ValorSeleccionado <> -1 Then
             m_doc_documentoComentarioNuevo.a_int_id_contacto = bus_contacto.ValorSeleccionado
         End If
-
-        m_doc_documentoComentarioNuevo.a_int_id_tarea = m_doc_documentoComentarioNuevo.a_int_id_tarea
 
         m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
 
@@ -1036,12 +1031,6 @@ Partial Class controles_seg_doc_documentoComentario
 
                         m_doc_documentoComentarioNuevo.a_int_id_usuario = 0
 
-                        If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                            m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                        Else
-                            m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                        End If
-
 
                         'valida que si es un registro nuevo este guarde bien.
                         If Request.QueryString("id") = "" Then
@@ -1075,7 +1064,6 @@ Partial Class controles_seg_doc_documentoComentario
                     m_doc_documentoComentarioNuevo.a_int_id_usuarioOriginal = samm_web.web.f_int_usuarioActual
                     m_doc_documentoComentarioNuevo.a_bol_recordar = False
                     m_doc_documentoComentarioNuevo.a_bol_cerrada = True
-                    m_doc_documentoComentarioNuevo.a_bol_active = True
 
                     m_doc_documentoComentarioNuevo.f_strActivar(Nothing)
 
@@ -1083,14 +1071,6 @@ Partial Class controles_seg_doc_documentoComentario
 
                     m_doc_documentoComentarioNuevo.a_int_id_usuario = 0
 
-                    If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                        m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                    Else
-                        m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                    End If
-
-
-                    m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
 
                     m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
 
@@ -1166,8 +1146,6 @@ Partial Class controles_seg_doc_documentoComentario
                                                 m_doc_documentoComentarioNuevo.a_int_id_contacto = bus_contacto.ValorSeleccionado
                                             End If
 
-                                            m_doc_documentoComentarioNuevo.a_int_id_tarea = m_doc_documentoComentarioNuevo.a_int_id_tarea
-
                                             m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
 
                                             m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
@@ -1177,17 +1155,9 @@ Partial Class controles_seg_doc_documentoComentario
 
                                             m_doc_documentoComentarioNuevo.a_bol_cerrada = False
 
-                                            m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
                                             'actualiza los recordatorios
                                             m_doc_documentoComentarioNuevo.a_int_id_usuario = Integer.Parse(m_str_usuario)
 
-
-                                            'Cuando ya exista el recordatorio
-                                            If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                                                m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                                            Else
-                                                m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                                            End If
 
 
                                             m_str_mensaje = m_doc_documentoComentarioNuevo.f_strActualizar(Nothing)
@@ -1261,13 +1231,9 @@ Partial Class controles_seg_doc_documentoComentario
         Dim m_int_idComentarioActual As Integer
         Dim m_str_mensaje As String
         Dim m_doc_documentoComentarioNuevo As capadatos.samm_datos.doc_documentoComentario = Nothing
-        Dim l_seg_usuario As capadatos.samm_datos.seg_usuario = Nothing
 
         m_str_mensaje = ""
         Dim m_int_idUsuario As Integer = 0
-        Dim m_idComentarioSeleccionado As Integer
-        Dim m_dtt As DataTable = Nothing
-        m_idComentarioSeleccionado = 0
 
         m_int_idComentarioExistente = 0
         m_int_idComentarioActual = 0
@@ -1292,8 +1258,6 @@ Partial Class controles_seg_doc_documentoComentario
         If bus_contacto.ValorSeleccionado <> -1 Then
             m_doc_documentoComentarioNuevo.a_int_id_contacto = bus_contacto.ValorSeleccionado
         End If
-
-        m_doc_documentoComentarioNuevo.a_int_id_tarea = m_doc_documentoComentarioNuevo.a_int_id_tarea
 
         m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
 
@@ -1331,12 +1295,6 @@ Partial Class controles_seg_doc_documentoComentario
                         m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
 
 
-                        If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                            m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                        Else
-                            m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                        End If
-
                         'valida que si es un registro nuevo este guarde bien.
                         If Request.QueryString("id") = "" Then
                             m_str_mensaje = m_doc_documentoComentarioNuevo.f_strInsertar(samm_web.web.f_str_licencia(True), samm_web.web.f_str_empresaActual, Nothing)
@@ -1365,21 +1323,12 @@ Partial Class controles_seg_doc_documentoComentario
                     m_doc_documentoComentarioNuevo.a_int_id_usuarioOriginal = samm_web.web.f_int_usuarioActual
                     m_doc_documentoComentarioNuevo.a_bol_recordar = False
                     m_doc_documentoComentarioNuevo.a_bol_cerrada = True
-                    m_doc_documentoComentarioNuevo.a_bol_active = True
 
                     m_doc_documentoComentarioNuevo.f_strActivar(Nothing)
 
                     m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = #1/1/1900#
 
                     m_doc_documentoComentarioNuevo.a_int_id_usuario = 0
-
-                    If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                        m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                    Else
-                        m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                    End If
-
-                    m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
 
                     m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
 
@@ -1404,7 +1353,7 @@ Partial Class controles_seg_doc_documentoComentario
 
                     'hay recordatorios, con fecha y con grilla
                     If rbl_recordar.SelectedValue = 1 And m_bol_recordatorio = True Then
-                        If grd_tecnicos.Rows.Count <> 0 And grd_tecnicos.Rows.Count <= 1 And grd_tecnicos.Rows.Count = 1 And grd_tecnicos.Rows.Count < 2 Then
+                        If grd_tecnicos.Rows.Count = 1 Then
 
                             If grd_tecnicos.Rows.Count <> 0 And fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# And fec_fecha_recordatorio.FechaSeleccionada <> #1/1/1900# Then
 
@@ -1413,12 +1362,6 @@ Partial Class controles_seg_doc_documentoComentario
                                     m_doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(CInt(Request.QueryString("id")), samm_web.web.f_int_usuarioActual)
                                 End If
                                 If m_doc_documentoComentario.a_int_id_usuario <> 0 Then
-                                    'Consulta la lista de usaurios
-                                    Dim l_str_sql As String = " id_cargo in (select id from seg_cargo where active=1) and Active=1 and accesoActivo=1  and habilitado=1"
-                                    If Me.a_bol_esproveedor Then
-                                        l_str_sql += "  and id" & " in (select id_usuario from ter_contacto where active=1 and " & " id_tercero in (" & f_int_obtenercliente(samm_web.web.f_int_usuarioActual) & "))"
-                                    End If
-
                                     m_str_usuariosViejos = m_doc_documentoComentario.a_int_id_usuario
 
                                 End If
@@ -1459,8 +1402,6 @@ Partial Class controles_seg_doc_documentoComentario
                                             m_doc_documentoComentarioNuevo.a_int_id_contacto = bus_contacto.ValorSeleccionado
                                         End If
 
-                                        m_doc_documentoComentarioNuevo.a_int_id_tarea = m_doc_documentoComentarioNuevo.a_int_id_tarea
-
                                         m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
 
                                         m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
@@ -1472,13 +1413,6 @@ Partial Class controles_seg_doc_documentoComentario
                                         'actualiza los recordatorios
                                         m_doc_documentoComentarioNuevo.a_int_id_usuario = Integer.Parse(m_str_usuariosViejos)
 
-
-                                        'Cuando ya exista el recordatorio
-                                        If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                                            m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                                        Else
-                                            m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                                        End If
 
 
                                         m_str_mensaje = m_doc_documentoComentarioNuevo.f_strActualizar(Nothing)
@@ -1503,7 +1437,7 @@ Partial Class controles_seg_doc_documentoComentario
 
                     End If
 
-                ElseIf grd_tecnicos.Rows.Count <> 0 And grd_tecnicos.Rows.Count <= 1 And grd_tecnicos.Rows.Count = 1 And grd_tecnicos.Rows.Count < 2 Then
+                ElseIf grd_tecnicos.Rows.Count = 1 Then
 
                     If grd_tecnicos.Rows.Count <> 0 And fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# And fec_fecha_recordatorio.FechaSeleccionada <> #1/1/1900# Then
 
@@ -1512,12 +1446,6 @@ Partial Class controles_seg_doc_documentoComentario
                             m_doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(CInt(Request.QueryString("id")), samm_web.web.f_int_usuarioActual)
                         End If
                         If m_doc_documentoComentario.a_int_id_usuario <> 0 Then
-                            'Consulta la lista de usaurios
-                            Dim l_str_sql As String = " id_cargo in (select id from seg_cargo where active=1) and Active=1 and accesoActivo=1  and habilitado=1"
-                            If Me.a_bol_esproveedor Then
-                                l_str_sql += " and id" & " in (select id_usuario from ter_contacto where active=1 and " & " id_tercero in (" & f_int_obtenercliente(samm_web.web.f_int_usuarioActual) & "))"
-                            End If
-
                             m_str_usuariosViejos = m_doc_documentoComentario.a_int_id_usuario
 
                         End If
@@ -1554,8 +1482,6 @@ Partial Class controles_seg_doc_documentoComentario
                                     m_doc_documentoComentarioNuevo.a_int_id_contacto = bus_contacto.ValorSeleccionado
                                 End If
 
-                                m_doc_documentoComentarioNuevo.a_int_id_tarea = m_doc_documentoComentarioNuevo.a_int_id_tarea
-
                                 m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
 
                                 m_doc_documentoComentarioNuevo.a_int_id_documento = bus_documento.ValorSeleccionado
@@ -1565,17 +1491,9 @@ Partial Class controles_seg_doc_documentoComentario
 
                                 m_doc_documentoComentarioNuevo.a_bol_cerrada = False
 
-                                m_doc_documentoComentarioNuevo.a_dat_fechaRecordar_fh = fec_fecha_recordatorio.FechaSeleccionada
                                 'actualiza los recordatorios
                                 m_doc_documentoComentarioNuevo.a_int_id_usuario = Integer.Parse(m_str_usuariosViejos)
 
-
-                                'Cuando ya exista el recordatorio
-                                If m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0 Then
-                                    m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = 0
-                                Else
-                                    m_doc_documentoComentarioNuevo.a_int_id_documentoComentario = m_doc_documentoComentarioNuevo.a_int_id_documentoComentario
-                                End If
 
 
                                 m_str_mensaje = m_doc_documentoComentarioNuevo.f_strActualizar(Nothing)
@@ -1622,20 +1540,16 @@ Partial Class controles_seg_doc_documentoComentario
     End Sub
 
     Public Sub s_actualizarValores()
-        Dim m_bol_recordatorio As Boolean
         Dim m_str_mensaje As String = ""
         Dim m_dtt_padres As DataTable
         Dim m_dtt_hijos As DataTable
-        Dim l_dtt_resultados As DataTable
 
         If lbl_mensaje.Text = "" Then
-            m_bol_recordatorio = samm_logica.Documento.f_bol_usarRecordatorios(samm_web.web.f_str_empresaActual)
 
             Dim m_int_idComentarioPadre As String
             Dim m_dtr_padre As DataRow
             Dim m_dtr_hijo As DataRow
 
-            l_dtt_resultados = New DataTable
             Dim l_doc_padre As capadatos.samm_datos.doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(a_int_idRegistroSeleccionado, samm_web.web.f_int_usuarioActual)
 
             m_dtt_hijos = New DataTable
@@ -1731,7 +1645,6 @@ Partial Class controles_seg_doc_documentoComentario
         ' contacto
         Dim l_prg_programaciones As DataTable = Nothing
         Dim l_doc_documentoComentario As capadatos.samm_datos.doc_documentoComentario
-        Dim l_doc_documentoComentarioEditar As capadatos.samm_datos.doc_documentoComentario
         Dim l_seg_usuario As capadatos.samm_datos.seg_usuario
         Dim m_doc_documentoComentario As capadatos.samm_datos.doc_documentoComentario
         Dim l_dtt_usuarios As DataTable
@@ -1740,9 +1653,7 @@ Partial Class controles_seg_doc_documentoComentario
         Dim m_dat_fecha As Date
 
 
-        Dim m_str_sql As String
         Dim m_str_id As String
-        Dim l_str_nombre As String
 
         If Me.a_bol_esproveedor Then
             m_str_filtroTecnicos += " and id" & " in (select id_usuario from ter_contacto where active=1 and " & " id_tercero in (" & f_int_obtenercliente(samm_web.web.f_int_usuarioActual) & "))"
@@ -1796,12 +1707,8 @@ Partial Class controles_seg_doc_documentoComentario
             End If
             l_doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(Integer.Parse(l_str_dia), samm_web.web.f_int_usuarioActual)
 
-            l_doc_documentoComentarioEditar = New capadatos.samm_datos.doc_documentoComentario(l_doc_documentoComentario.a_int_id_documento, samm_web.web.f_int_usuarioActual)
-
 
             l_seg_usuario = Nothing
-            m_str_sql = ""
-            l_str_nombre = " * "
             m_doc_documentoComentario = Nothing
 
             If Request.QueryString("id") <> Nothing Then
