@@ -71,7 +71,7 @@ Partial Class controles_seg_cat_versionEquipo
 
             txt_versionEquipo.CssClass = "txt_formulario_blo"
             txt_versionEquipo_codigo.CssClass = "txt_formulario_blo"
-            CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).CssClass = "_blo"
+            bus_catalogo_equipo.CssClass = "_blo"
 
         End If
 
@@ -82,7 +82,7 @@ Partial Class controles_seg_cat_versionEquipo
 
             txt_versionEquipo.CssClass = "txt_formulario_bus"
             txt_versionEquipo_codigo.CssClass = "txt_formulario_bus"
-            CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).CssClass = "_bus"
+            bus_catalogo_equipo.CssClass = "_bus"
 
         End If
 
@@ -91,7 +91,7 @@ Partial Class controles_seg_cat_versionEquipo
 
             txt_versionEquipo.CssClass = "txt_formulario"
             txt_versionEquipo_codigo.CssClass = "txt_formulario"
-            CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).CssClass = ""
+            bus_catalogo_equipo.CssClass = ""
 
         End If
     End Sub
@@ -107,29 +107,29 @@ Partial Class controles_seg_cat_versionEquipo
     Public Sub s_enlazar(ByVal p_int_idRegistro As Integer)
         If p_int_idRegistro > 0 Then
 
-            Dim ldc_catalogo As New capadatos.samm_datos.cat_versionEquipo(p_int_idRegistro, samm_web.web.f_int_usuarioActual)
+            Dim l_cat_versionEquipo As New capadatos.samm_datos.cat_versionEquipo(p_int_idRegistro, samm_web.web.f_int_usuarioActual)
             a_int_idRegistroSeleccionado = p_int_idRegistro
-            a_str_uid = ldc_catalogo.f_str_getUid()
+            a_str_uid = l_cat_versionEquipo.f_str_getUid()
             ' The editable flag decides two things: whether auxiliary texts are loaded, and
             ' whether the lookup is bound by id or only shows the stored text.
             m_bol_registroEditable = Aplicacion.f_bol_registroEditable(a_str_uid, "cat_versionEquipo")
 
             If Not m_bol_registroEditable Then
-                ldc_catalogo.f_str_enlazarAuxiliares()
+                l_cat_versionEquipo.f_str_enlazarAuxiliares()
             End If
-            txt_versionEquipo.Text = ldc_catalogo.a_str_versionEquipo
-            txt_versionEquipo_codigo.Text = ldc_catalogo.a_str_versionEquipo_codigo
+            txt_versionEquipo.Text = l_cat_versionEquipo.a_str_versionEquipo
+            txt_versionEquipo_codigo.Text = l_cat_versionEquipo.a_str_versionEquipo_codigo
             If m_bol_registroEditable Then
                 ' A "ce" value that is not an integer is dropped, so only digits reach the filter.
                 ' For example, ce=12 gives "id=12", while ce=abc or no ce gives no filter.
                 Dim lstr_ce As String = Me.Request.QueryString("ce")
                 Dim lint_ce As Integer
                 If Not Integer.TryParse(lstr_ce, lint_ce) Then lstr_ce = ""
-                CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).a_str_filtros = If(lstr_ce = "", "", "id=" & lstr_ce)
-                bus_catalogo_equipo.ValorSeleccionado = ldc_catalogo.a_int_id_catalogo_equipo
+                bus_catalogo_equipo.a_str_filtros = If(lstr_ce = "", "", "id=" & lstr_ce)
+                bus_catalogo_equipo.ValorSeleccionado = l_cat_versionEquipo.a_int_id_catalogo_equipo
                 bus_catalogo_equipo.a_str_texto = ""
             Else
-                bus_catalogo_equipo.a_str_texto = ldc_catalogo.a_str_catalogo_equipo_aux
+                bus_catalogo_equipo.a_str_texto = l_cat_versionEquipo.a_str_catalogo_equipo_aux
             End If
 
             If m_bol_registroEditable Then
@@ -148,24 +148,24 @@ Partial Class controles_seg_cat_versionEquipo
         End If
     End Sub
     Public Sub s_guardarFormulario()
-        Dim lc_catalogo As New capadatos.samm_datos.cat_versionEquipo(a_int_idRegistroSeleccionado, samm_web.web.f_int_usuarioActual)
+        Dim l_cat_versionEquipo As New capadatos.samm_datos.cat_versionEquipo(a_int_idRegistroSeleccionado, samm_web.web.f_int_usuarioActual)
         Dim [error] As String = ""
-        lc_catalogo.a_str_versionEquipo = txt_versionEquipo.Text
-        lc_catalogo.a_str_versionEquipo_codigo = txt_versionEquipo_codigo.Text
+        l_cat_versionEquipo.a_str_versionEquipo = txt_versionEquipo.Text
+        l_cat_versionEquipo.a_str_versionEquipo_codigo = txt_versionEquipo_codigo.Text
 
 
         ' -1 means nothing is selected, so the record keeps its current equipment id.
         If bus_catalogo_equipo.ValorSeleccionado <> -1 Then
-            lc_catalogo.a_int_id_catalogo_equipo = bus_catalogo_equipo.ValorSeleccionado
+            l_cat_versionEquipo.a_int_id_catalogo_equipo = bus_catalogo_equipo.ValorSeleccionado
         End If
 
         ' An id of 0 means a new record. It is inserted, then details are copied from the previous
         ' version. Both error messages are concatenated, so any non-empty text aborts.
         If a_int_idRegistroSeleccionado = 0 Then
-            [error] = lc_catalogo.f_strInsertar(samm_web.web.f_str_licencia(True), samm_web.web.f_str_empresaActual("cat_varsionEquipo"), Nothing)
-            [error] &= Catalogo.f_str_copiarDetalleANuevaVersion(lc_catalogo, samm_web.web.f_str_empresaActual("cat_varsionEquipo"), samm_web.web.f_str_licencia(True), samm_web.web.f_int_usuarioActual)
+            [error] = l_cat_versionEquipo.f_strInsertar(samm_web.web.f_str_licencia(True), samm_web.web.f_str_empresaActual("cat_versionEquipo"), Nothing)
+            [error] &= Catalogo.f_str_copiarDetalleANuevaVersion(l_cat_versionEquipo, samm_web.web.f_str_empresaActual("cat_versionEquipo"), samm_web.web.f_str_licencia(True), samm_web.web.f_int_usuarioActual)
         Else
-            [error] = lc_catalogo.f_strActualizar(Nothing)
+            [error] = l_cat_versionEquipo.f_strActualizar(Nothing)
         End If
 
         ' The exception is thrown before the close script and the state change, so the window
@@ -173,7 +173,7 @@ Partial Class controles_seg_cat_versionEquipo
         If [error] <> "" Then
             Throw New Exception(Resources.res_mensajes.errorGuardar & [error])
         Else
-            a_int_idRegistroSeleccionado = lc_catalogo.a_int_id
+            a_int_idRegistroSeleccionado = l_cat_versionEquipo.a_int_id
 
             If Me.Request.QueryString("nx") <> "" Then
                 ' Non-word characters are stripped from "nx" before it becomes part of a function
@@ -250,7 +250,7 @@ Partial Class controles_seg_cat_versionEquipo
         ' This runs after s_enlazar, so it replaces that filter. It also fixes the equipment
         ' lookup to this id and makes it required.
         If Me.Request.QueryString("ce") <> "" Then
-            CType(bus_catalogo_equipo, samm_controles.busquedaAvanzada).a_str_filtros = "id=" & CType(Me.Request.QueryString("ce"), Integer)
+            bus_catalogo_equipo.a_str_filtros = "id=" & CType(Me.Request.QueryString("ce"), Integer)
             bus_catalogo_equipo.ValorSeleccionado = CType(Me.Request.QueryString("ce"), Integer)
             bus_catalogo_equipo.a_bln_obligatorio = True
         End If
