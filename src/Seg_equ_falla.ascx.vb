@@ -158,25 +158,25 @@ Partial Public Class controles_seg_equ_falla
     Sub s_enlazar(ByVal p_int_idRegistro As Integer)
 
         If p_int_idRegistro > 0 Then
-            Dim usr_actual As New capadatos.samm_datos.equ_falla(p_int_idRegistro, f_int_usuarioActual())
+            Dim obj_falla As New capadatos.samm_datos.equ_falla(p_int_idRegistro, f_int_usuarioActual())
             a_int_idRegistroSeleccionado = p_int_idRegistro
 
 
-            a_str_uid = usr_actual.f_str_getUid()
+            a_str_uid = obj_falla.f_str_getUid()
 
             ' A record that is not editable also gets its auxiliary data loaded before display.
             m_bol_registroEditable = Aplicacion.f_bol_registroEditable(a_str_uid, "equ_falla")
 
             If Not m_bol_registroEditable Then
-                usr_actual.f_str_enlazarAuxiliares()
+                obj_falla.f_str_enlazarAuxiliares()
             End If
 
-            txt_falla.Text = usr_actual.a_str_falla
-            txt_falla_codigo.Text = usr_actual.a_str_falla_codigo
-            bus_fallaPadre.ValorSeleccionado = usr_actual.a_int_id_falla
+            txt_falla.Text = obj_falla.a_str_falla
+            txt_falla_codigo.Text = obj_falla.a_str_falla_codigo
+            bus_fallaPadre.ValorSeleccionado = obj_falla.a_int_id_falla
             bus_fallaPadre.s_enlazar()
 
-            txt_procedimiento.Texto = usr_actual.a_str_procedimiento
+            txt_procedimiento.Texto = obj_falla.a_str_procedimiento
 
             ' Here the id is already above zero, so editing needs a_bln_puedeEditar; otherwise the
             ' record is view-only.
@@ -198,45 +198,45 @@ Partial Public Class controles_seg_equ_falla
 
     Public Sub s_guardarFormulario()
         ' An id of 0 builds a new record; any other id loads the existing one for update.
-        Dim usr_actual As New capadatos.samm_datos.equ_falla(a_int_idRegistroSeleccionado, f_int_usuarioActual())
+        Dim obj_falla As New capadatos.samm_datos.equ_falla(a_int_idRegistroSeleccionado, f_int_usuarioActual())
         Dim str_mensaje As String = ""
 
 
-        usr_actual.a_str_falla = txt_falla.Text
-        usr_actual.a_str_falla_codigo = txt_falla_codigo.Text
+        obj_falla.a_str_falla = txt_falla.Text
+        obj_falla.a_str_falla_codigo = txt_falla_codigo.Text
 
-        Dim act As Integer
-        ' act is 0 only for an existing record whose parent changed. New records and unchanged
-        ' parents get 1 and skip the parent check below.
-        If a_int_idRegistroSeleccionado <> 0 AndAlso Not ((Not a_int_idRegistroSeleccionado = 0) And usr_actual.a_int_id_falla = bus_fallaPadre.ValorSeleccionado) Then
-            act = 0
+        Dim int_sinValidarPadre As Integer
+        ' int_sinValidarPadre is 0 only for an existing record whose parent changed. New records
+        ' and unchanged parents get 1 and skip the parent check below.
+        If a_int_idRegistroSeleccionado <> 0 AndAlso Not ((Not a_int_idRegistroSeleccionado = 0) And obj_falla.a_int_id_falla = bus_fallaPadre.ValorSeleccionado) Then
+            int_sinValidarPadre = 0
         Else
-            act = 1
+            int_sinValidarPadre = 1
         End If
 
-        If act <> 0 OrElse Equipo.f_bol_validarAgregadoFallaPadre(bus_fallaPadre.ValorSeleccionado, a_int_idRegistroSeleccionado, f_str_empresaActual("equ_falla")) Then
+        If int_sinValidarPadre <> 0 OrElse Equipo.f_bol_validarAgregadoFallaPadre(bus_fallaPadre.ValorSeleccionado, a_int_idRegistroSeleccionado, f_str_empresaActual("equ_falla")) Then
 
 
             ' -1 means no parent was picked, so the stored parent is kept.
             If bus_fallaPadre.ValorSeleccionado <> -1 Then
-                usr_actual.a_int_id_falla = bus_fallaPadre.ValorSeleccionado
+                obj_falla.a_int_id_falla = bus_fallaPadre.ValorSeleccionado
             End If
 
-            usr_actual.a_str_procedimiento = txt_procedimiento.Texto
+            obj_falla.a_str_procedimiento = txt_procedimiento.Texto
 
             If Request.QueryString("f") = "f" Then
-                usr_actual.a_int_id_tipoFalla = 1
+                obj_falla.a_int_id_tipoFalla = 1
             ElseIf Request.QueryString("f") = "c" Then
-                usr_actual.a_int_id_tipoFalla = 2
+                obj_falla.a_int_id_tipoFalla = 2
             Else
                 ' With no valid "f" value the record is saved as a failure (type 1).
-                usr_actual.a_int_id_tipoFalla = 1
+                obj_falla.a_int_id_tipoFalla = 1
             End If
 
             If a_int_idRegistroSeleccionado = 0 Then
-                str_mensaje = usr_actual.f_strInsertar(f_str_licencia(True), f_str_empresaActual(), Nothing)
+                str_mensaje = obj_falla.f_strInsertar(f_str_licencia(True), f_str_empresaActual(), Nothing)
             Else
-                str_mensaje = usr_actual.f_strActualizar(Nothing)
+                str_mensaje = obj_falla.f_strActualizar(Nothing)
             End If
 
             ' A non-empty message from insert or update means the save failed and is raised as an
@@ -245,7 +245,7 @@ Partial Public Class controles_seg_equ_falla
                 Throw New Exception(res_mensajes.errorGuardar & str_mensaje)
             Else
                 ' After an insert this picks up the id of the new record.
-                a_int_idRegistroSeleccionado = usr_actual.a_int_id
+                a_int_idRegistroSeleccionado = obj_falla.a_int_id
 
                 ' With "nx" set, the opener window gets the new id and the name of the search
                 ' callback to run, then this window closes. The "nx" value is JavaScript-encoded
