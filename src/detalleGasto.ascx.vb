@@ -549,9 +549,9 @@ Partial Class controles_seg_gas_detalleGasto
 
     End Sub
 
-    Public Sub s_sugerirFechaGasto(ByVal p_int_gasto As String)
+    Public Sub s_sugerirFechaGasto(ByVal p_str_gasto As String)
 
-        Dim l_obj_gas_gasto As New capadatos.samm_datos.gas_gasto(CInt(p_int_gasto), f_int_usuarioActual())
+        Dim l_obj_gas_gasto As New capadatos.samm_datos.gas_gasto(CInt(p_str_gasto), f_int_usuarioActual())
         fec_fecha_ff.FechaSeleccionada = l_obj_gas_gasto.a_dat_fecha_ff
 
     End Sub
@@ -559,9 +559,9 @@ Partial Class controles_seg_gas_detalleGasto
     ''' <summary>
     ''' The id is read as Int64 here, while s_sugerirFechaGasto uses CInt.
     ''' </summary>
-    Public Sub s_sugerirFechaGasto_Gasto(ByVal p_int_gasto As String)
+    Public Sub s_sugerirFechaGasto_Gasto(ByVal p_str_gasto As String)
 
-        Dim l_obj_doc_documento_gasto As New capadatos.samm_datos.doc_documento_gasto(Convert.ToInt64(p_int_gasto), f_int_usuarioActual())
+        Dim l_obj_doc_documento_gasto As New capadatos.samm_datos.doc_documento_gasto(Convert.ToInt64(p_str_gasto), f_int_usuarioActual())
         fec_fecha_ff.FechaSeleccionada = l_obj_doc_documento_gasto.a_dat_fecha_ff
 
     End Sub
@@ -593,7 +593,7 @@ Partial Class controles_seg_gas_detalleGasto
                 ' several.
                 hid_hidPrecio.Value = CStr(ldtt_articuloBodega.Rows(0).Item("costo"))
             Else
-                hid_hidPrecio.Value = CStr(0)
+                hid_hidPrecio.Value = "0"
             End If
         End If
         ' valor is cantidad times precio. For example, 3 × 12.5 gives 37.5. With no cantidad,
