@@ -176,11 +176,11 @@ Public Class controles_seg_ter_tercero
         lbl_esProspecto.Text = web.f_str_textoDesdeArchivoRecurso("res_metadata", "ter_tercero_esProspecto")
         ' Each role list reacts in the browser as soon as it changes. rbl_esEmpresaPropia is left
         ' without the handler because s_cambiarEstilo does not look at it.
-        rbl_esCliente.Attributes("onChange") = s_funcionJavascriptRBL()
-        rbl_esProveedor.Attributes("onChange") = s_funcionJavascriptRBL()
-        rbl_esTransportador.Attributes("onChange") = s_funcionJavascriptRBL()
-        rbl_esFabricante.Attributes("onChange") = s_funcionJavascriptRBL()
-        rbl_esProspecto.Attributes("onChange") = s_funcionJavascriptRBL()
+        rbl_esCliente.Attributes("onChange") = f_str_funcionJavascriptRBL()
+        rbl_esProveedor.Attributes("onChange") = f_str_funcionJavascriptRBL()
+        rbl_esTransportador.Attributes("onChange") = f_str_funcionJavascriptRBL()
+        rbl_esFabricante.Attributes("onChange") = f_str_funcionJavascriptRBL()
+        rbl_esProspecto.Attributes("onChange") = f_str_funcionJavascriptRBL()
         ' The NIT pattern comes from the general config of the current company. An empty value
         ' turns off the format check.
         Dim l_str_validarNit As String = samm_logica.Aplicacion.f_str_parametroGeneral(enu_config.general_ValidarNit.ToString(), "general", web.f_str_empresaActual("gen_config"))
@@ -193,7 +193,7 @@ Public Class controles_seg_ter_tercero
         lbl_crearCotizacion.Text = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_ter", "seguimiento")
         ' The quotation subtype lookup offers only subtypes that doc_flujoDocumento lists as
         ' destinations of origin subtype 0 in origin state 0, limited to document type 4.
-        bus_subtipoCotizacion.a_str_filtros = "id in (select id_subtipoDocumento_destino from doc_flujoDocumento where id_subtipoDocumento_origen=0 and id_estadoTipoDocumento_origen=0) and id_tipoDocumento=" & 4
+        bus_subtipoCotizacion.a_str_filtros = "id in (select id_subtipoDocumento_destino from doc_flujoDocumento where id_subtipoDocumento_origen=0 and id_estadoTipoDocumento_origen=0) and id_tipoDocumento=4"
         ' The postback lets s_cambiarEstilo re-apply the validators on the server to match the
         ' prospect choice.
         rbl_esProspecto.AutoPostBack = True
@@ -399,34 +399,34 @@ Public Class controles_seg_ter_tercero
             ' Booleans are shown as the list values 1 and 0. Saving and filtering read back those
             ' same values.
             If l_ter_tercero.a_bol_esCliente Then
-                rbl_esCliente.SelectedValue = 1
+                rbl_esCliente.SelectedValue = enu_siNoGen.si
             Else
-                rbl_esCliente.SelectedValue = 0
+                rbl_esCliente.SelectedValue = enu_siNoGen.no
             End If
             If l_ter_tercero.a_bol_esProveedor Then
-                rbl_esProveedor.SelectedValue = 1
+                rbl_esProveedor.SelectedValue = enu_siNoGen.si
             Else
-                rbl_esProveedor.SelectedValue = 0
+                rbl_esProveedor.SelectedValue = enu_siNoGen.no
             End If
             If l_ter_tercero.a_bol_esTransportador Then
-                rbl_esTransportador.SelectedValue = 1
+                rbl_esTransportador.SelectedValue = enu_siNoGen.si
             Else
-                rbl_esTransportador.SelectedValue = 0
+                rbl_esTransportador.SelectedValue = enu_siNoGen.no
             End If
             If l_ter_tercero.a_bol_esFabricante Then
-                rbl_esFabricante.SelectedValue = 1
+                rbl_esFabricante.SelectedValue = enu_siNoGen.si
             Else
-                rbl_esFabricante.SelectedValue = 0
+                rbl_esFabricante.SelectedValue = enu_siNoGen.no
             End If
             If l_ter_tercero.a_bol_esEmpresaPropia Then
-                rbl_esEmpresaPropia.SelectedValue = 1
+                rbl_esEmpresaPropia.SelectedValue = enu_siNoGen.si
             Else
-                rbl_esEmpresaPropia.SelectedValue = 0
+                rbl_esEmpresaPropia.SelectedValue = enu_siNoGen.no
             End If
             If l_ter_tercero.a_bol_esProspecto Then
-                Me.rbl_esProspecto.SelectedValue = 1
+                Me.rbl_esProspecto.SelectedValue = enu_siNoGen.si
             Else
-                rbl_esProspecto.SelectedValue = 0
+                rbl_esProspecto.SelectedValue = enu_siNoGen.no
             End If
             txt_clasificacion.Text = l_ter_tercero.a_str_clasificacion
             bus_listaprecios.ValorSeleccionado = samm_logica.Miscelanea.f_str_campoToComas(capadatos.samm_datos.ter_tercero_listaprecio.f_dttter_tercero_listaprecios("active=1 and id_tercero in (" & l_ter_tercero.a_int_id & ")", "", "", ""), "id_listaprecio", ",")
@@ -435,9 +435,9 @@ Public Class controles_seg_ter_tercero
             ' permissions.
             If m_bol_registroEditable Then
                 '--- si el usuario tiene permisos de creación y no hay registro seleccionado entonces puede crear un registro
-                If a_int_idRegistroSeleccionado = enu_siNoGen.no AndAlso a_bln_puedeCrear Then
+                If a_int_idRegistroSeleccionado = 0 AndAlso a_bln_puedeCrear Then
                     Me.a_enu_estadoFormulario = enu_estadoFormulario.edicion
-                ElseIf a_int_idRegistroSeleccionado > enu_siNoGen.no AndAlso a_bln_puedeEditar Then
+                ElseIf a_int_idRegistroSeleccionado > 0 AndAlso a_bln_puedeEditar Then
                     Me.a_enu_estadoFormulario = enu_estadoFormulario.edicion
                 Else
                     Me.a_enu_estadoFormulario = enu_estadoFormulario.consulta
@@ -450,10 +450,10 @@ Public Class controles_seg_ter_tercero
     End Sub
 
     Public Sub s_guardarFormulario()
-        Dim p_int_idContacto As Integer
+        Dim l_int_idContacto As Integer
         ' This flag is True only when the loaded record has id 0, which happens on insert. It
         ' decides whether a quotation draft is created for a prospect.
-        Dim l_bol_actualizar As Boolean = False
+        Dim l_bol_nuevo As Boolean = False
 
         lbl_mensaje.Text = ""
         Dim l_error As String
@@ -474,7 +474,7 @@ Public Class controles_seg_ter_tercero
         End If
         Dim l_ter_tercero As New capadatos.samm_datos.ter_tercero(Me.a_int_idRegistroSeleccionado, web.f_int_usuarioActual)
         If l_ter_tercero.a_int_id = 0 Then
-            l_bol_actualizar = True
+            l_bol_nuevo = True
         End If
         l_ter_tercero.a_str_tercero = txt_tercero.Text
         l_ter_tercero.a_str_tercero_codigo = txt_tercero_codigo.Text
@@ -536,10 +536,10 @@ Public Class controles_seg_ter_tercero
                 ' the second '|'-separated field. Clearing l_error lets the later steps run. Any
                 ' other reply stays as error text.
                 If l_error.Contains(respuesta.A.ToString) Then
-                    ' p_int_idContacto is filled only here. asignarContacto runs only when contact
+                    ' l_int_idContacto is filled only here. asignarContacto runs only when contact
                     ' text was given and this step succeeded, so it never receives the default 0
                     ' through that path.
-                    p_int_idContacto = l_error.Split("|"c)(1)
+                    l_int_idContacto = l_error.Split("|"c)(1)
                     l_error = ""
                 End If
             End If
@@ -569,7 +569,7 @@ Public Class controles_seg_ter_tercero
                         If txt_contacto.Text <> "" Then
                             l_array_str = l_error.Split("|"c)
                             l_int_idSucursal = l_array_str(1)
-                            asignarContacto(l_int_idSucursal, p_int_idContacto)
+                            asignarContacto(l_int_idSucursal, l_int_idContacto)
                             'Insertar contacto-sucursal
                         End If
                         l_error = ""
@@ -597,7 +597,7 @@ Public Class controles_seg_ter_tercero
         End If
 
         'Crear documento prospecto
-        If l_bol_actualizar AndAlso rbl_esProspecto.SelectedValue = 1 And l_error = "" Then
+        If l_bol_nuevo AndAlso rbl_esProspecto.SelectedValue = enu_siNoGen.si And l_error = "" Then
             ' A quotation draft is created only for a newly inserted tercero marked as prospect,
             ' and only if every earlier step left l_error empty. When a draft id above 0 comes
             ' back, it opens in a new browser window through a startup script.
@@ -1161,7 +1161,7 @@ Public Class controles_seg_ter_tercero
     ''' obligatoriosTipoTercero. The FindControl calls need an inner "rfv_buscado" in each of the
     ''' three lookups.
     ''' </summary>
-    Private Function s_funcionJavascriptRBL() As String
+    Private Function f_str_funcionJavascriptRBL() As String
         Return "javascript:obligatoriosTipoTercero('" & rbl_esCliente.ClientID & "','" & rbl_esProveedor.ClientID & "'," & _
             "'" & rbl_esFabricante.ClientID & "','" & rbl_esTransportador.ClientID & "','" & rbl_esProspecto.ClientID & "','" & rfv_tercero_nombreCorto.ClientID & "','" & _
             rfv_direccion.ClientID & "','" & rfv_esCliente.ClientID & "','" & rfv_esProveedor.ClientID & "','" & rfv_esTransportador.ClientID & "','" & rfv_esFabricante.ClientID & "','" & rfv_tercero_nit.ClientID & "','" & _
