@@ -69,7 +69,7 @@ Partial Class controles_seg_doc_documentoComentario
         If rbl_recordar.SelectedValue IsNot Nothing AndAlso rbl_recordar.SelectedValue <> "" Then
 
             'Si se activan los recordatorios
-            If rbl_recordar.SelectedValue = 1 Then
+            If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.si Then
 
                 'si es para alguien mas o para cualquier tecnico
                 If fec_fecha_recordatorio.FechaSeleccionada < #2/2/1900# Then
@@ -83,7 +83,7 @@ Partial Class controles_seg_doc_documentoComentario
             Else
                 'para mi
                 tr_opcionRecordar.Attributes("style") = "display:"
-                rbl_opcionRecordar.SelectedValue = 0
+                rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.no
                 tr_fechaRecordar.Attributes("style") = "display:none"
                 tr_usuario.Attributes("style") = "display:none"
                 lbl_mensaje.Attributes("style") = "display:none"
@@ -168,7 +168,7 @@ Partial Class controles_seg_doc_documentoComentario
         lbl_siguienteDocumento.Text = samm_web.web.f_str_textoDesdeArchivoRecurso("res_etiquetas_doc", "siguienteDocumento")
 
         'opcion para recordar 
-        rbl_opcionRecordar.SelectedValue = 0
+        rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.no
 
 
         If Not IsPostBack Then
@@ -197,7 +197,7 @@ Partial Class controles_seg_doc_documentoComentario
 
             End If
 
-            rbl_opcionRecordar.SelectedValue = 0
+            rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.no
         End If
 
         s_validarEditar()
@@ -262,7 +262,7 @@ Partial Class controles_seg_doc_documentoComentario
             Dim m_doc_documento As New capadatos.samm_datos.doc_documento(l_documentoComentario.a_int_id_documento, -1)
 
             If Not l_documentoComentario.a_bol_recordar And Not l_documentoComentario.a_bol_cerrada Then
-                rbl_recordar.SelectedValue = 1
+                rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.si
 
                 tr_fechaRecordar.Attributes("style") = "display:"
 
@@ -270,7 +270,7 @@ Partial Class controles_seg_doc_documentoComentario
 
                 tr_opcionRecordar.Attributes("style") = "display:none"
             Else
-                rbl_recordar.SelectedValue = 0
+                rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no
 
                 tr_fechaRecordar.Attributes("style") = "display:none"
 
@@ -527,12 +527,12 @@ Partial Class controles_seg_doc_documentoComentario
 
 
                 ' Si se desea recordar usaurio y cliente, se recuerda para mi
-                If rbl_recordar.SelectedValue = 0 Then
+                If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no Then
 
-                    If rbl_opcionRecordar.SelectedValue = 1 Then
+                    If rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.si Then
 
                         'Inserta el documento comentario cuando crean un comentario  
-                        If rbl_recordar.SelectedValue = 0 Then
+                        If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no Then
                             m_dat_fechaRecordar_fh = #1/1/1900#
                             m_bol_recordar = True
                             m_bol_cerrada = True
@@ -559,7 +559,7 @@ Partial Class controles_seg_doc_documentoComentario
                         Throw New Exception(Resources.res_mensajes.errorGuardar + m_str_resultado)
                     End If
 
-                ElseIf rbl_recordar.SelectedValue = 1 And l_bol_usarRecordatorios Then 'Si se desea recordar algo entre usuarios
+                ElseIf rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.si And l_bol_usarRecordatorios Then 'Si se desea recordar algo entre usuarios
 
                     If grd_tecnicos.Rows.Count > 0 And fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# And fec_fecha_recordatorio.FechaSeleccionada <> #1/1/1900# Then
 
@@ -598,7 +598,7 @@ Partial Class controles_seg_doc_documentoComentario
                     lbl_mensaje.Text = samm_web.web.f_str_textoDesdeArchivoRecurso("res_mensajes", "noConfiguradoRecordatorio")
                 End If
 
-                If rbl_recordar.SelectedValue = 1 And (grd_tecnicos.Rows.Count = 0 Or fec_fecha_recordatorio.FechaSeleccionada = #12:00:00 AM# Or fec_fecha_recordatorio.FechaSeleccionada = #1/1/1900#) Or lbl_mensaje.Text <> "" Then
+                If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.si And (grd_tecnicos.Rows.Count = 0 Or fec_fecha_recordatorio.FechaSeleccionada = #12:00:00 AM# Or fec_fecha_recordatorio.FechaSeleccionada = #1/1/1900#) Or lbl_mensaje.Text <> "" Then
                     lbl_mensaje.Attributes("style") = "display:"
                 Else
                     'Si se inserta correctamente, se regresa el formulario al estado de detallar
@@ -1005,13 +1005,13 @@ Partial Class controles_seg_doc_documentoComentario
         If rbl_recordar.SelectedValue <> Nothing Then
 
             'seleccionamos que se desea recordar
-            If rbl_recordar.SelectedValue = 0 Then
+            If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no Then
 
                 'Si no hay recordatorios
                 'Se verifica si el comentario es para mi
-                If rbl_opcionRecordar.SelectedValue = 1 Then
+                If rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.si Then
 
-                    If rbl_recordar.SelectedValue = 0 Then
+                    If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no Then
 
                         'Esta editando un comentario para si mismo
 
@@ -1093,7 +1093,7 @@ Partial Class controles_seg_doc_documentoComentario
                 If fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# Or grd_tecnicos.Rows.Count = 0 Then
 
                     'hay recordatorios, con fecha y con grilla
-                    If rbl_recordar.SelectedValue = 1 And m_bol_recordatorio = True Then
+                    If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.si And m_bol_recordatorio = True Then
 
                         If grd_tecnicos.Rows.Count <> 0 Then
 
@@ -1271,13 +1271,13 @@ Partial Class controles_seg_doc_documentoComentario
         If rbl_recordar.SelectedValue <> Nothing Then
 
             'seleccionamos que se desea recordar
-            If rbl_recordar.SelectedValue = 0 Then
+            If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no Then
 
                 'Si no hay recordatorios
                 'Se verifica si el comentario es para mi
-                If rbl_opcionRecordar.SelectedValue = 1 Then
+                If rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.si Then
 
-                    If rbl_recordar.SelectedValue = 0 Then
+                    If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.no Then
 
                         'Esta editando un comentario para si mismo
 
@@ -1352,7 +1352,7 @@ Partial Class controles_seg_doc_documentoComentario
                 If fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# Or grd_tecnicos.Rows.Count = 0 Then
 
                     'hay recordatorios, con fecha y con grilla
-                    If rbl_recordar.SelectedValue = 1 And m_bol_recordatorio = True Then
+                    If rbl_recordar.SelectedValue = samm_logica.enu_siNoGen.si And m_bol_recordatorio = True Then
                         If grd_tecnicos.Rows.Count = 1 Then
 
                             If grd_tecnicos.Rows.Count <> 0 And fec_fecha_recordatorio.FechaSeleccionada <> #12:00:00 AM# And fec_fecha_recordatorio.FechaSeleccionada <> #1/1/1900# Then
@@ -1649,7 +1649,7 @@ Partial Class controles_seg_doc_documentoComentario
         Dim m_doc_documentoComentario As capadatos.samm_datos.doc_documentoComentario
         Dim l_dtt_usuarios As DataTable
         Dim l_dtt_clientes As DataTable
-        Dim l_str_dia As String
+        Dim l_str_id As String
         Dim m_dat_fecha As Date
 
 
@@ -1696,16 +1696,16 @@ Partial Class controles_seg_doc_documentoComentario
             l_prg_programaciones = capadatos.samm_datos.ort_programacion.f_dttort_programaciones(" desde_fh >=" & capadatos.samm_datos.Idae.f_str_fechaBD_hora(m_dat_fecha) & " and desde_fh<" & capadatos.samm_datos.Idae.f_str_fechaBD_hora(m_dat_fecha.AddDays(1)) & "  and id_tipoprogramacion in (3) and active=1 " & m_str_id, "", "seg_usuario_nombre as nombre ,id_usuario as id,seg_usuario_usuario as usuario", "")
 
             m_int_usuario = samm_web.web.f_int_usuarioActual
-            l_str_dia = ""
+            l_str_id = ""
 
 
             ' Obtiene el registros que se va actualizar o copiar
             If Request.QueryString("d") <> Nothing Then
-                l_str_dia = Request.QueryString("d")
+                l_str_id = Request.QueryString("d")
             ElseIf Request.QueryString("id") <> Nothing Then
-                l_str_dia = Request.QueryString("id")
+                l_str_id = Request.QueryString("id")
             End If
-            l_doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(Integer.Parse(l_str_dia), samm_web.web.f_int_usuarioActual)
+            l_doc_documentoComentario = New capadatos.samm_datos.doc_documentoComentario(Integer.Parse(l_str_id), samm_web.web.f_int_usuarioActual)
 
 
             l_seg_usuario = Nothing
