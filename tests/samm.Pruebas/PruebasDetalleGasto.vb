@@ -2,8 +2,8 @@ Imports Xunit
 Imports capadatos.samm_datos
 
 ''' <summary>
-''' The expense lines form (forms/gas/gas_detalleGasto.aspx) driven through the site, one test a
-''' job of its issue, plus the REG skip and the cost fallbacks. Each test makes its own rows.
+''' The expense lines form (forms/gas/gas_detalleGasto.aspx) driven through the site, one test for
+''' each thing the form does, plus the REG skip and the cost fallbacks. Each test makes its own rows.
 ''' </summary>
 Public Class PruebasDetalleGasto
     Private Const c_str_pagina As String = "/forms/gas/gas_detalleGasto.aspx"

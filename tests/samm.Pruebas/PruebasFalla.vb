@@ -3,7 +3,8 @@ Imports capadatos.samm_datos
 
 ''' <summary>
 ''' The failures and causes form (forms/equ/equ_falla.aspx, f=f failures, f=c causes) driven
-''' through the site, one test a job of its issue. Each test makes its own rows with unique names.
+''' through the site, one test for each thing the form does. Each test makes its own rows with
+''' unique names.
 ''' </summary>
 Public Class PruebasFalla
     Private Const c_str_pagina As String = "/forms/equ/equ_falla.aspx"

@@ -2,8 +2,8 @@ Imports Xunit
 Imports capadatos.samm_datos
 
 ''' <summary>
-''' The rental payments form (forms/equ/equ_pagoAlquiler.aspx) driven through the site, one test a
-''' job of its issue. Each test makes its own rental and payments.
+''' The rental payments form (forms/equ/equ_pagoAlquiler.aspx) driven through the site, one test for
+''' each thing the form does. Each test makes its own rental and payments.
 ''' </summary>
 Public Class PruebasPagoAlquiler
     Private Const c_str_pagina As String = "/forms/equ/equ_pagoAlquiler.aspx"

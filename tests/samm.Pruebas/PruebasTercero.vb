@@ -2,7 +2,8 @@ Imports Xunit
 Imports capadatos.samm_datos
 
 ''' <summary>
-''' The third parties form (/forms/ter/ter_tercero.aspx) through the site, one test a job.
+''' The third parties form (/forms/ter/ter_tercero.aspx) through the site, one test for each thing the
+''' form does.
 ''' </summary>
 Public Class PruebasTercero
     Private Const c_str_pagina As String = "/forms/ter/ter_tercero.aspx"
@@ -261,7 +262,7 @@ Public Class PruebasTercero
     End Sub
 
     ''' <summary>
-    ''' No page of the first commit calls editarContacto: the test calls it on an instance of the
+    ''' No page calls editarContacto: the test calls it on an instance of the
     ''' form's class, as the page holding the form would.
     ''' </summary>
     <Fact>

@@ -3,7 +3,7 @@ Imports capadatos.samm_datos
 
 ''' <summary>
 ''' The equipment versions form (forms/cat/cat_versionEquipo.aspx) driven through the site, one
-''' test a job of its issue. Each test makes its own rows with unique names.
+''' test for each thing the form does. Each test makes its own rows with unique names.
 ''' </summary>
 Public Class PruebasVersionEquipo
     Private Const c_str_pagina As String = "/forms/cat/cat_versionEquipo.aspx"
