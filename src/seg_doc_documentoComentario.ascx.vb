@@ -189,14 +189,6 @@ Partial Class controles_seg_doc_documentoComentario
             tr_usuario.Attributes("style") = "display:none"
 
 
-            If Request.QueryString("id") <> "" Then
-                Dim m_doc_documentoComentario As New capadatos.samm_datos.doc_documentoComentario(CInt(Request.QueryString("id")), samm_web.web.f_int_usuarioActual)
-
-                If m_doc_documentoComentario.a_int_id_usuario = 0 Then
-                End If
-
-            End If
-
             rbl_opcionRecordar.SelectedValue = samm_logica.enu_siNoGen.no
         End If
 
@@ -884,8 +876,7 @@ Partial Class controles_seg_doc_documentoComentario
     ' '''<returns></returns>
     ' '''<remarks></remarks>
     Private Function f_dtt_comentariosOtrosusuarios(ByVal p_int_id As Integer) As DataTable
-        Dim m_dtt As DataTable = capadatos.samm_datos.doc_documentoComentario.f_dttdoc_documentoComentarios(" id =" & p_int_id.ToString & " or id_documentoComentario=" & p_int_id.ToString, "", "id,id_usuario,id_documentoComentario", samm_web.web.f_str_empresaActual)
-        Return m_dtt
+        Return capadatos.samm_datos.doc_documentoComentario.f_dttdoc_documentoComentarios(" id =" & p_int_id.ToString & " or id_documentoComentario=" & p_int_id.ToString, "", "id,id_usuario,id_documentoComentario", samm_web.web.f_str_empresaActual)
     End Function
 
     'indica si el comentario existe
