@@ -80,6 +80,7 @@ Partial Class controles_seg_doc_documentoComentario
                 tr_usuario.Attributes("style") = "display:"
                 tr_opcionRecordar.Attributes("style") = "display:none"
                 fec_fecha_recordatorio.a_bln_obligatorio = True
+                fec_fecha_recordatorio.a_bol_validarRango = True
             Else
                 'para mi
                 tr_opcionRecordar.Attributes("style") = "display:"
@@ -88,6 +89,7 @@ Partial Class controles_seg_doc_documentoComentario
                 tr_usuario.Attributes("style") = "display:none"
                 lbl_mensaje.Attributes("style") = "display:none"
                 fec_fecha_recordatorio.a_bln_obligatorio = False
+                fec_fecha_recordatorio.a_bol_validarRango = False
 
             End If
         End If

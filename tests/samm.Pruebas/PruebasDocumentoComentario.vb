@@ -129,6 +129,15 @@ Public Class PruebasDocumentoComentario
         f_str_guardar(l_cli)
         Assert.Equal({"0,1", "1,1"}, {f_str_columna(l_str_mio, "id_usuario"), f_str_columna(l_str_mio, "recordar")})
         Assert.Contains("window.opener.capturarNuevoID('" & f_str_columna(l_str_mio, "id").Split(","c)(0) & "',", l_cli.a_str_html)
+        ' Recordar Sí y luego No: la fecha oculta (hoy) ya no se valida, y se guarda como para todos.
+        Dim l_str_siNo As String = f_str_unico("siNo")
+        l_cli = f_cli_eligiendo("1", l_str_siNo)
+        l_cli.s_poner("rbl_recordar", "0")
+        l_cli.f_str_postback("rbl_recordar")
+        f_str_guardar(l_cli)
+        Assert.DoesNotContain("La fecha del recordatorio debe ser posterior a hoy.</li>", l_cli.a_str_html)
+        Assert.Contains("window.close();", l_cli.a_str_html)
+        Assert.Equal({"0", "0"}, {f_str_columna(l_str_siNo, "id_usuario"), f_str_columna(l_str_siNo, "recordar")})
     End Sub
 
     <Fact>
